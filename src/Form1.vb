@@ -29,6 +29,8 @@ Public Class Form1
 
         Dim saltValueBytes As Byte()
         saltValueBytes = Encoding.ASCII.GetBytes(saltvalue)
+        '' Rfc2898DeriveBytes needs at least 8 salt bytes: a shorter salt is padded with zeros.
+        If saltValueBytes.Length < 8 Then ReDim Preserve saltValueBytes(7)
 
         '' Convert our ciphertext into a byte array.
         Dim cipherTextBytes As Byte()
@@ -110,6 +112,8 @@ Public Class Form1
 
         Dim saltValueBytes As Byte()
         saltValueBytes = Encoding.ASCII.GetBytes(SaltValue)
+        '' Rfc2898DeriveBytes needs at least 8 salt bytes: a shorter salt is padded with zeros.
+        If saltValueBytes.Length < 8 Then ReDim Preserve saltValueBytes(7)
 
         '' Convert our plaintext into a byte array.
         '' Let us assume that plaintext contains UTF8-encoded characters.
