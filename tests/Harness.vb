@@ -1,0 +1,174 @@
+' Test helpers: start the stand-ins, give each test a folder with its own Config.xml (its own area),
+' answer the modal windows that a job opens, and read the database the way the program does.
+Imports System.Reflection
+
+Public Module Harness
+    Public Const User As String = "sa"
+    Public Const Secret As String = "rfid2017"
+    Public ReadOnly Here As String = AppDomain.CurrentDomain.BaseDirectory
+    Friend ReadOnly Started As New List(Of Process)
+    Dim sqlServerUp As Boolean
+
+    ''' <summary>Starts one of the stand-ins under mono; its output lines are collected in output.</summary>
+    Public Function StartStub(exe As String, arguments As String, Optional output As List(Of String) = Nothing) As Process
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Here, exe) & """ " & arguments)
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        info.RedirectStandardError = True
+        Dim stub As Process = Process.Start(info)
+        AddHandler stub.OutputDataReceived, Sub(sender, e)
+                                                If output IsNot Nothing AndAlso e.Data IsNot Nothing Then SyncLock output : output.Add(e.Data) : End SyncLock
+                                            End Sub
+        stub.BeginOutputReadLine()
+        stub.BeginErrorReadLine()
+        SyncLock Started
+            Started.Add(stub)
+        End SyncLock
+        Return stub
+    End Function
+
+    Public Sub WaitForPort(port As Integer)
+        Dim until As DateTime = Now.AddSeconds(20)
+        Do
+            Try
+                Using client As New Net.Sockets.TcpClient("127.0.0.1", port)
+                    Return
+                End Using
+            Catch ex As Net.Sockets.SocketException
+                If Now > until Then Throw
+                Threading.Thread.Sleep(100)
+            End Try
+        Loop
+    End Sub
+
+    ''' <summary>A SQL Server stand-in on port with a new database made from schema.</summary>
+    Public Sub StartSqlServer(port As Integer, schema As String)
+        Dim database As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".db")
+        StartStub("SqlServerStub.exe", String.Format("""{0}"" ""{1}"" {2} {3} {4}", database, schema, User, Secret, port))
+        WaitForPort(port)
+    End Sub
+
+    ''' <summary>The run's SQL Server stand-in on 1433, started once.</summary>
+    Public Sub UseSqlServer()
+        If sqlServerUp Then Return
+        StartSqlServer(1433, Path.Combine(Here, "Schema.sql"))
+        sqlServerUp = True
+    End Sub
+
+    ''' <summary>A folder holding a Config.xml for area, its password plain, as a user first writes it.</summary>
+    Public Function ConfigFolder(area As String, Optional server As String = "127.0.0.1", Optional password As String = Secret) As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+        Directory.CreateDirectory(folder)
+        Dim config As New DataSet
+        config.ReadXml(Path.Combine(Here, "Config.xml"))
+        config.Tables(0).Rows(0)("SKMArea") = area
+        config.Tables(0).Rows(0)("Servername") = server
+        config.Tables(0).Rows(0)("Password") = password
+        config.WriteXml(Path.Combine(folder, "Config.xml"))
+        Return folder
+    End Function
+
+    ''' <summary>This thread's Form1 (the program's default instance), reading the Config.xml of folder.</summary>
+    Public Function MainWindow(folder As String) As Form1
+        Dim window As Form1 = Global.RFIDServer2017.My.MyProject.Forms.Form1
+        window.strpath = folder
+        Return window
+    End Function
+
+    ''' <summary>A query on the run's database, values bound as @p0, @p1 ...</summary>
+    Public Function Sql(query As String, ParamArray values() As Object) As DataTable
+        Using connection As New SqlConnection("Server=127.0.0.1;uid=" & User & ";pwd=" & Secret & ";database=RFID")
+            Dim adapter As New SqlDataAdapter(query, connection)
+            For i As Integer = 0 To values.Length - 1
+                adapter.SelectCommand.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            Dim table As New DataTable
+            adapter.Fill(table)
+            Return table
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Runs action; each modal window that opens meanwhile gets the next answer, in order. Fails
+    ''' when an answer is left over.
+    ''' </summary>
+    Public Sub Answer(action As Action, ParamArray answers() As Action(Of Form))
+        Dim pending As New Queue(Of Action(Of Form))(answers)
+        Dim seen As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   For Each window As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If window.Modal AndAlso window.Visible AndAlso seen.Add(window) AndAlso pending.Count > 0 Then pending.Dequeue()(window)
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+        Assert.Empty(pending)
+    End Sub
+
+    ''' <summary>An answer for a message box: checks its text, then presses button.</summary>
+    Public Function Message(text As String, Optional button As String = "OK") As Action(Of Form)
+        Return Sub(box)
+                   Dim shown = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)
+                   Press(box, button)
+                   Assert.Equal(text, shown)
+               End Sub
+    End Function
+
+    ''' <summary>Clicks the button of window whose caption is text.</summary>
+    Public Sub Press(window As Control, text As String)
+        For Each child As Control In window.Controls
+            If TypeOf child Is Button AndAlso child.Text.Replace("&", "") = text Then
+                CType(child, Button).PerformClick()
+                Return
+            End If
+        Next
+        Throw New InvalidOperationException("no button " & text & " in " & window.Text)
+    End Sub
+
+    ''' <summary>Lets the windows' timers run until condition holds or seconds pass.</summary>
+    Public Function WaitFor(condition As Func(Of Boolean), Optional seconds As Double = 10) As Boolean
+        Dim until As DateTime = Now.AddSeconds(seconds)
+        While Now < until
+            Application.DoEvents()
+            If condition() Then Return True
+            Threading.Thread.Sleep(20)
+        End While
+        Return condition()
+    End Function
+
+    Public Function OpenWindows(Of T As Form)() As List(Of T)
+        Return Application.OpenForms.OfType(Of T)().ToList()
+    End Function
+
+    Public Function GridValues(grid As DataGridView, column As String) As List(Of String)
+        Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(column).Value.ToString()).ToList()
+    End Function
+End Module
+
+''' <summary>Closes every window a test left open, so that the next test starts from none.</summary>
+Public MustInherit Class WindowTest
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each window As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            window.Dispose()
+        Next
+    End Sub
+End Class
+
+''' <summary>The test classes that start stand-ins share them; they are ended when the run ends.</summary>
+<CollectionDefinition("Stand-ins")>
+Public Class StandIns
+    Implements ICollectionFixture(Of StandIns), IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each stub In Started
+            If Not stub.HasExited Then stub.Kill()
+        Next
+    End Sub
+End Class
