@@ -369,7 +369,7 @@ Public Class Form1
         With DataGridView1
             If MsgBox("Are You sure to delete " & .Item("Machine", ingridindex).Value.ToString, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     Dim dtM_A As New SqlClient.SqlDataAdapter("delete ipaddressnew where ipaddressnewid=@id", sql_conn)
-                    dtM_A.SelectCommand.Parameters.AddWithValue("@id", .Item("ipaddressnewid", ingridindex).Value.ToString)
+                    dtM_A.SelectCommand.Parameters.AddWithValue("@id", .Item("IPAddressNewID", ingridindex).Value.ToString)
                     Dim dsM As New DataSet
                     dtM_A.Fill(dsM)
                     RefreshDB()

@@ -628,7 +628,7 @@ Public Class ModBusTCP
     Private Sub Timer4_Tick(sender As System.Object, e As System.EventArgs) Handles Timer4.Tick
         Dim cnt As Int16
         For cnt = 1 To Form1.DataGridView1.RowCount
-            If CDbl(Form1.DataGridView1("ipaddressnewid", cnt - 1).Value.ToString) = IPAddressNewID Then
+            If CDbl(Form1.DataGridView1("IPAddressNewID", cnt - 1).Value.ToString) = IPAddressNewID Then
                 ' Depends on the caption set by StopPLC. Checks run in priority order:
                 ' disconnected, no reply, clock off, then healthy. Only the healthy state
                 ' refreshes runtime.
