@@ -95,10 +95,18 @@ Public Module Harness
     Public Sub Answer(action As Action, ParamArray answers() As Action(Of Form))
         Dim pending As New Queue(Of Action(Of Form))(answers)
         Dim seen As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Dim failure As Exception = Nothing
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    For Each window As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                       If window.Modal AndAlso window.Visible AndAlso seen.Add(window) AndAlso pending.Count > 0 Then pending.Dequeue()(window)
+                                       If window.Modal AndAlso window.Visible AndAlso seen.Add(window) AndAlso pending.Count > 0 Then
+                                           Try
+                                               pending.Dequeue()(window)
+                                           Catch ex As Exception
+                                               If failure Is Nothing Then failure = ex
+                                               window.Close()
+                                           End Try
+                                       End If
                                    Next
                                End Sub
         timer.Start()
@@ -107,6 +115,7 @@ Public Module Harness
         Finally
             timer.Dispose()
         End Try
+        If failure IsNot Nothing Then Throw failure
         Assert.Empty(pending)
     End Sub
 

@@ -63,4 +63,230 @@ Public Class MainWindowTests
         adapter.Fill(machine)
         Assert.True(machine.Columns.Contains("MachinePacker"))
     End Sub
+
+    <Fact>
+    Public Sub EveryTwoSecondsTheRowsAreColouredAndTheHeartbeatWritten()
+        Dim area As String = NewArea()
+        Device(area, 111, "")
+        Device(area, 112, "")
+        Sql("insert into machineruntime (machineid,runtime) select machineid,getdate() from machine where description=@p0 " &
+            "insert into machineruntime (machineid,runtime) select machineid,'1 Jan 2020 00:00:00' from machine where description=@p1", "MJ111", "MJ112")
+        Dim before As DateTime = Sql("select runtime from runtime").Rows(0)(0)
+        Dim window As Form1 = MainWindow(ConfigFolder(area))
+        window.Show()
+
+        Assert.True(WaitFor(Function() CDate(Sql("select runtime from runtime").Rows(0)(0)) > before, 5))
+        Assert.Equal({Color.SkyBlue, Color.Pink}, window.DataGridView1.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.DefaultCellStyle.BackColor))
+    End Sub
+
+    <Fact>
+    Public Sub AddLUAddsTheDeviceAndItsNewBrandAndBatch()
+        Dim area As String = NewArea()
+        Dim window As Form1 = MainWindow(ConfigFolder(area))
+        window.Show()
+        Dim refused As Boolean = False
+        For Each number In {"121", "122"}
+            Answer(Sub() window.Button2.PerformClick(),
+                   Sub(dialog)
+                       Dim device As AddDevice = dialog
+                       Dim letter As New KeyPressEventArgs("a"c)
+                       GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(device.txNama, {letter})
+                       refused = letter.Handled
+                       device.txNama.Text = number
+                       device.txPacker.Text = "7"
+                       device.txIPAddress.Text = "127.0.0.1"
+                       device.txIPHMI.Text = "127.0.0.1"
+                       device.txBrandMaker.Text = area
+                       device.txBrandPacker.Text = area & "P"
+                       device.txBatchMaker.Text = area & number
+                       device.txBatchPacker.Text = area & "P"
+                       device.txVersi.Text = "2"
+                       Press(device, "OK")
+                   End Sub,
+                   Message("Done"))
+        Next
+
+        Assert.True(refused)
+        Assert.Equal({"MJ121", "MJ122"}, GridValues(window.DataGridView1, "Machine"))
+        Dim added As DataTable = Sql("select * from _Machine_ViewAll where area=@p0", area)
+        Assert.Equal({"PJ7", "PJ7"}, added.Rows.Cast(Of DataRow)().Select(Function(r) r("MachinePacker")))
+        Assert.Equal({area & "121", area & "122"}, added.Rows.Cast(Of DataRow)().Select(Function(r) r("Batch")))
+        Assert.Equal(1, Sql("select * from brand where code=@p0", area).Rows.Count)
+        Assert.Equal("127.0.0.1 ", Sql("select iphmi from ipaddressnew where machine=@p0", "MJ121").Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub AddKDFAsksOnlyTheKDFNoAndAddsThePacker()
+        Dim area As String = NewArea()
+        Dim window As Form1 = MainWindow(ConfigFolder(area))
+        window.Show()
+        Dim shown As String = ""
+        Answer(Sub() window.Button7.PerformClick(),
+               Sub(dialog)
+                   Dim device As AddDevice = dialog
+                   shown = String.Join(",", device.Controls.Cast(Of Control)().Where(Function(c) c.Visible AndAlso Not TypeOf c Is Button).Select(Function(c) c.Text).OrderBy(Function(t) t))
+                   device.txPacker.Text = "KDF" & area
+                   Press(device, "OK")
+               End Sub,
+               Message("Done"))
+
+        Assert.Equal(",KDF No", shown)
+        Assert.Equal(1, Sql("select * from ipaddressnew where machine=@p0", "KDF" & area).Rows.Count)
+        Assert.Equal("KDF" & area, Sql("select machinepacker from machine where description=@p0 and area=@p1", "KDF" & area, area).Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteDeviceRemovesItsIPAddressRowAfterConfirmation()
+        Dim area As String = NewArea()
+        Device(area, 131, "")
+        Device(area, 132, "")
+        Dim window As Form1 = MainWindow(ConfigFolder(area))
+        window.Show()
+        window.DataGridView1.CurrentCell = window.DataGridView1.Rows(0).Cells("Machine")
+        Answer(Sub() window.Button3.PerformClick(), Message("Are You sure to delete MJ131", "Yes"), Message("Done"))
+
+        Assert.Equal({"MJ132"}, GridValues(window.DataGridView1, "Machine"))
+        Assert.Equal(0, Sql("select * from ipaddressnew where machine=@p0", "MJ131").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub EditDeviceFillsTheDialogAndUpdatesTheMachine()
+        Dim area As String = NewArea()
+        Device(area, 141, "")
+        Dim window As Form1 = MainWindow(ConfigFolder(area))
+        window.Show()
+        window.DataGridView1.CurrentCell = window.DataGridView1.Rows(0).Cells("Machine")
+        Dim filled As String = ""
+        Answer(Sub() window.Button4.PerformClick(),
+               Sub(dialog)
+                   Dim device As AddDevice = dialog
+                   filled = device.txNama.Text & "/" & device.txPacker.Text & "/" & device.txVersi.Text
+                   device.txBrandMaker.Text = area
+                   Press(device, "OK")
+               End Sub,
+               Message("Done"))
+
+        Assert.Equal("141/141/3", filled)
+        Assert.Equal(area, Sql("select brand from _Machine_ViewAll where area=@p0", area).Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub ListDeletesARowOnlyBehindThePassword()
+        Dim area As String = NewArea()
+        Device(area, 151, "")
+        Dim window As Form1 = MainWindow(ConfigFolder(area))
+        window.Show()
+        window.Button5.PerformClick()
+        Dim list As List = OpenWindows(Of List)().Single()
+        Dim row As Integer = GridValues(list.DataGridView1, "Machine").IndexOf("MJ151")
+        list.DataGridView1.CurrentCell = list.DataGridView1.Rows(row).Cells("Machine")
+
+        Answer(Sub() list.Button1.PerformClick(),
+               Sub(dialog)
+                   CType(dialog, Password).txPassword.Text = "wrong"
+                   Press(dialog, "OK")
+               End Sub)
+        Assert.Equal(1, Sql("select * from ipaddressnew where machine=@p0", "MJ151").Rows.Count)
+        Answer(Sub() list.Button1.PerformClick(),
+               Sub(dialog)
+                   CType(dialog, Password).txPassword.Text = Secret
+                   Press(dialog, "OK")
+               End Sub,
+               Message("Apakah anda yakin menghapus?", "Yes"))
+
+        Assert.Equal("IPAddressNew", list.Text)
+        Assert.Equal(0, Sql("select * from ipaddressnew where machine=@p0", "MJ151").Rows.Count)
+        Assert.DoesNotContain("MJ151", GridValues(list.DataGridView1, "Machine"))
+        window.Button6.PerformClick()
+        Dim machines As List = OpenWindows(Of List)().Single(Function(w) w.Text = "Machine")
+        Assert.Contains("MJ151", GridValues(machines.DataGridView1, "Description"))
+    End Sub
+
+    ''' <summary>A tag record as ModBusTCP stores it.</summary>
+    Shared Sub History(brand As String, machineNo As Integer, idMachine As Integer, rtc As String)
+        Sql("insert into historynew (brand,defbrand,machineno,idmachine,rtc) select @p0,@p0,@p1,@p2,@p3", brand, machineNo, idMachine, rtc)
+    End Sub
+
+    Shared Function OpenReport() As Report
+        Dim window As Form1 = MainWindow(ConfigFolder(NewArea()))
+        window.Show()
+        window.Button1.PerformClick()
+        Dim report As Report = OpenWindows(Of Report)().Single()
+        report.dtDari.Value = New DateTime(2026, 3, 1, 8, 0, 0)
+        report.dtHingga.Value = New DateTime(2026, 3, 1, 9, 0, 0)
+        Return report
+    End Function
+
+    <Fact>
+    Public Sub ReportFiltersByTipeBrandMachineAndDateRange()
+        Dim brand As String = NewArea()
+        History(brand, 9101, 4, "2026/03/01 08:00:00")
+        History(brand, 9101, 0, "2026/03/01 08:10:00")
+        History(brand & "X", 9101, 4, "2026/03/01 08:20:00")
+        History(brand, 9102, 4, "2026/03/01 08:30:00")
+        History(brand, 9101, 4, "2026/03/01 09:00:00")
+        History(brand, 9101, 4, "2026/03/01 07:59:59")
+        Dim report As Report = OpenReport()
+        report.cbTipe.Text = "Packer In"
+        report.txBrand.Text = brand
+        report.txMachineNo.Text = "1"
+        report.btRefresh.PerformClick()
+
+        Assert.Equal({New DateTime(2026, 3, 1, 8, 0, 0)}, report.DataGridView1.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells("RTC").Value))
+        Assert.Equal("Packer In", report.DataGridView1.Rows(0).Cells("Tipe").Value)
+    End Sub
+
+    <Fact>
+    Public Sub SummaryCountsPackerInAndPreRFIDPerMakerRun()
+        Sql("insert into brand (brandid,code) select 9001,'SUMP' insert into brand (brandid,code) select 9002,'SUMM' " &
+            "insert into history (typeid,rtcsource,machineid,src_machineid,brandid,def_brandid,batchid,rtc) select 4,'2026/03/01 07:00:00',1,2,9001,9002,0,'2026/03/01 08:05:00' " &
+            "insert into history (typeid,rtcsource,machineid,src_machineid,brandid,def_brandid,batchid,rtc) select 4,'2026/03/01 07:00:00',1,2,9001,9002,0,'2026/03/01 08:06:00' " &
+            "insert into history (typeid,rtcsource,machineid,src_machineid,brandid,def_brandid,batchid,rtc) select 8,'2026/03/01 07:00:00',1,2,9001,9002,0,'2026/03/01 08:01:00'")
+        Dim report As Report = OpenReport()
+        report.cbTipe.Text = "Summary"
+        report.btRefresh.PerformClick()
+
+        Dim row As DataGridViewRow = report.DataGridView1.Rows(0)
+        Assert.Equal(1, report.DataGridView1.Rows.Count)
+        Assert.Equal({2, 1}, {row.Cells("PackerInQty").Value, row.Cells("PreRfidQty").Value})
+        Assert.Equal(New DateTime(2026, 3, 1, 8, 6, 0), row.Cells("PackerIn").Value)
+        Assert.Equal("Brand Error", row.Cells("Status").Value)
+    End Sub
+
+    <Fact>
+    Public Sub SaveCSVWritesTheShownColumnsOrSaysTheTableIsEmpty()
+        Dim brand As String = NewArea()
+        History(brand, 9201, 6, "2026/03/01 08:15:00")
+        Dim report As Report = OpenReport()
+        report.cbTipe.Text = "%"
+        report.txBrand.Text = brand & "none"
+        Answer(Sub() report.btSaveCSV.PerformClick(), Message("Tabel kosong"))
+
+        report.txBrand.Text = brand
+        report.btRefresh.PerformClick()
+        Dim file As String = Path.GetTempFileName()
+        report.save_csv(file, report.DataGridView1, FileMode.Create, 0)
+        Dim lines() As String = IO.File.ReadAllLines(file)
+        Assert.StartsWith("Brand,DefBrand,Machine To,Machine From,RTC,", lines(0))
+        Assert.StartsWith(brand & "," & brand & ",9201,", lines(1))
+    End Sub
+
+    <Fact>
+    Public Sub AFailingStatementComesBackAsSqlException()
+        Dim failed = Assert.Throws(Of SqlException)(Function() Sql("select * from NoSuchTable"))
+        Assert.Contains("NoSuchTable", failed.Message)
+        Assert.Equal(1, Sql("select 1 one").Rows(0)("one"))
+    End Sub
+
+    <Fact>
+    Public Sub StartedWithNoArgumentItHandsItselfToTheLauncherAndCloses()
+        Dim folder As String = ConfigFolder(NewArea())
+        File.Copy(Path.Combine(Here, "RFIDServer2017.exe"), Path.Combine(folder, "RFIDServer2017.exe"))
+        File.WriteAllText(Path.Combine(folder, "HMSRun.exe"), "#!/bin/sh" & vbLf & "echo ""$@"" > handed.txt" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(folder, "HMSRun.exe")).WaitForExit()
+        Using program As Process = Process.Start(New ProcessStartInfo("mono", "RFIDServer2017.exe") With {.WorkingDirectory = folder, .UseShellExecute = False})
+            Assert.True(program.WaitForExit(30000))
+        End Using
+        Assert.True(File.Exists(Path.Combine(folder, "handed.txt")))
+    End Sub
 End Class
