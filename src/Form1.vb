@@ -396,8 +396,8 @@ Public Class Form1
             If frmAddDevice.OK Then
                 Dim dtM_A As New SqlClient.SqlDataAdapter(" update machine set versi=@versi,brandid=" & GetTableIDWithNew("Brand", frmAddDevice.txBrandMaker.Text, "Code").ToString & ",batchid=" & GetTableIDWithNew("Batch", frmAddDevice.txBatchMaker.Text, "Description").ToString & ",brandpackerid=" & GetTableIDWithNew("Brand", frmAddDevice.txBrandPacker.Text, "Code").ToString & ",batchpackerid=" & GetTableIDWithNew("Batch", frmAddDevice.txBatchPacker.Text, "Description").ToString & ",description=@description,machinepacker=@machinepacker where machineid=@machineid", sql_conn)
                 dtM_A.SelectCommand.Parameters.AddWithValue("@versi", frmAddDevice.txVersi.Text)
-                dtM_A.SelectCommand.Parameters.AddWithValue("@description", frmAddDevice.txNama.Text)
-                dtM_A.SelectCommand.Parameters.AddWithValue("@machinepacker", frmAddDevice.txPacker.Text)
+                dtM_A.SelectCommand.Parameters.AddWithValue("@description", "MJ" & frmAddDevice.txNama.Text)
+                dtM_A.SelectCommand.Parameters.AddWithValue("@machinepacker", "PJ" & frmAddDevice.txPacker.Text)
                 dtM_A.SelectCommand.Parameters.AddWithValue("@machineid", .Item("MachineID", ingridindex).Value.ToString)
                 Dim dsM As New DataSet
                 Try

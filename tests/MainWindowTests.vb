@@ -167,7 +167,8 @@ Public Class MainWindowTests
                Message("Done"))
 
         Assert.Equal("141/141/3", filled)
-        Assert.Equal(area, Sql("select brand from _Machine_ViewAll where area=@p0", area).Rows(0)(0))
+        Assert.Equal({"MJ141"}, GridValues(window.DataGridView1, "Machine"))
+        Assert.Equal({area}, GridValues(window.DataGridView1, "BrandMaker"))
     End Sub
 
     <Fact>
