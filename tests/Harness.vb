@@ -14,13 +14,16 @@ Public Module Harness
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Here, exe) & """ " & arguments)
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
-        info.RedirectStandardError = True
         Dim stub As Process = Process.Start(info)
-        AddHandler stub.OutputDataReceived, Sub(sender, e)
-                                                If output IsNot Nothing AndAlso e.Data IsNot Nothing Then SyncLock output : output.Add(e.Data) : End SyncLock
-                                            End Sub
-        stub.BeginOutputReadLine()
-        stub.BeginErrorReadLine()
+        Dim reader As New Threading.Thread(Sub()
+                                               Dim line As String = stub.StandardOutput.ReadLine()
+                                               While line IsNot Nothing
+                                                   If output IsNot Nothing Then SyncLock output : output.Add(line) : End SyncLock
+                                                   line = stub.StandardOutput.ReadLine()
+                                               End While
+                                           End Sub)
+        reader.IsBackground = True
+        reader.Start()
         SyncLock Started
             Started.Add(stub)
         End SyncLock
@@ -55,6 +58,70 @@ Public Module Harness
         sqlServerUp = True
     End Sub
 
+    ''' <summary>What the PLC stand-in printed: one line for each request it was sent.</summary>
+    Public ReadOnly PlcOutput As New List(Of String)
+    Dim plc As Process
+
+    ''' <summary>The run's PLC stand-in on 127.0.0.1:502, its registers cleared.</summary>
+    Public Sub UsePlc()
+        If plc Is Nothing OrElse plc.HasExited Then
+            plc = StartStub("ModbusPlc.exe", "", PlcOutput)
+            WaitForPort(502)
+        End If
+        SetRegisters(0, New Integer(63) {})
+        SetRegisters(&H4000, New Integer(63) {})
+    End Sub
+
+    Public Sub StopPlc()
+        plc.Kill()
+        plc.WaitForExit()
+    End Sub
+
+    ''' <summary>Whether the PLC stand-in printed a line starting with line after the first skip lines.</summary>
+    Public Function PlcPrinted(line As String, Optional skip As Integer = 0) As Boolean
+        SyncLock PlcOutput
+            Return PlcOutput.Skip(skip).Any(Function(printed) printed.StartsWith(line))
+        End SyncLock
+    End Function
+
+    ''' <summary>Another Modbus client's request to the PLC stand-in, and its reply.</summary>
+    Function Modbus(pdu As Byte(), replyLength As Integer) As Byte()
+        Using client As New Net.Sockets.TcpClient("127.0.0.1", 502)
+            Dim frame As Byte() = New Byte() {0, 1, 0, 0, 0, CByte(pdu.Length + 1), 1}.Concat(pdu).ToArray()
+            client.GetStream().Write(frame, 0, frame.Length)
+            Dim reply(replyLength - 1) As Byte
+            Dim done As Integer = 0
+            While done < replyLength
+                done += client.GetStream().Read(reply, done, replyLength - done)
+            End While
+            Return reply
+        End Using
+    End Function
+
+    ''' <summary>Writes registers from address (function 16).</summary>
+    Public Sub SetRegisters(address As Integer, ParamArray values() As Integer)
+        Dim pdu As New List(Of Byte) From {16, CByte(address \ 256), CByte(address Mod 256), 0, CByte(values.Length), CByte(values.Length * 2)}
+        For Each value In values
+            pdu.Add(CByte(value \ 256))
+            pdu.Add(CByte(value Mod 256))
+        Next
+        Modbus(pdu.ToArray(), 12)
+    End Sub
+
+    ''' <summary>
+    ''' Sets bytes of the table that a Versi 3 window reads (function 04 from 0): row 2r is the low
+    ''' byte of register r and row 2r + 1 its high byte.
+    ''' </summary>
+    Public Sub SetRows(row As Integer, ParamArray values() As Integer)
+        For Each value In values
+            Dim reply As Byte() = Modbus(New Byte() {3, 0, CByte(row \ 2), 0, 1}, 11)
+            Dim register As Integer = reply(9) * 256 + reply(10)
+            register = If(row Mod 2 = 0, (register And &HFF00) Or value, (value << 8) Or (register And &HFF))
+            SetRegisters(row \ 2, register)
+            row += 1
+        Next
+    End Sub
+
     ''' <summary>A folder holding a Config.xml for area, its password plain, as a user first writes it.</summary>
     Public Function ConfigFolder(area As String, Optional server As String = "127.0.0.1", Optional password As String = Secret) As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
@@ -74,6 +141,16 @@ Public Module Harness
         window.strpath = folder
         Return window
     End Function
+
+    Public Function NewArea() As String
+        Return "A" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
+    ''' <summary>A device as Add LU leaves it: its machine row (packer PJ, batches 0) and its ipaddressnew row.</summary>
+    Public Sub Device(area As String, machine As String, ip As String, Optional versi As Integer = 3, Optional iphmi As String = "")
+        Sql("insert into machine (machineid,batchid,batchpackerid,description,machinepacker,area,versi) select coalesce(max(machineid),0)+1,0,0,@p0,@p1,@p2,@p4 from machine " &
+            "insert into ipaddressnew (machine,ipaddress,iphmi) select @p0,@p3,@p5", machine, machine.Replace("MJ", "PJ"), area, ip, versi, iphmi)
+    End Sub
 
     ''' <summary>A query on the run's database, values bound as @p0, @p1 ...</summary>
     Public Function Sql(query As String, ParamArray values() As Object) As DataTable

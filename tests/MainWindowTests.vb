@@ -7,22 +7,12 @@ Public Class MainWindowTests
         UseSqlServer()
     End Sub
 
-    Shared Function NewArea() As String
-        Return "A" & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
-    ''' <summary>A device as Add LU leaves it: its machine row (MJ number) and its ipaddressnew row.</summary>
-    Shared Sub Device(area As String, number As Integer, ip As String)
-        Sql("insert into machine (machineid,description,machinepacker,area,versi) select coalesce(max(machineid),0)+1,@p0,@p1,@p2,3 from machine " &
-            "insert into ipaddressnew (machine,ipaddress,iphmi) select @p0,@p3,''", "MJ" & number, "PJ" & number, area, ip)
-    End Sub
-
     <Fact>
     Public Sub StartEncryptsThePasswordAndOpensTheAreasDevices()
         Dim area As String = NewArea()
-        Device(area, 101, "127.0.0.1")
-        Device(area, 102, "127.0.0.1")
-        Device(NewArea(), 103, "127.0.0.1")
+        Device(area, "MJ101", "127.0.0.1")
+        Device(area, "MJ102", "127.0.0.1")
+        Device(NewArea(), "MJ103", "127.0.0.1")
         Dim folder As String = ConfigFolder(area)
         Dim window As Form1 = MainWindow(folder)
         window.Show()
@@ -67,8 +57,8 @@ Public Class MainWindowTests
     <Fact>
     Public Sub EveryTwoSecondsTheRowsAreColouredAndTheHeartbeatWritten()
         Dim area As String = NewArea()
-        Device(area, 111, "")
-        Device(area, 112, "")
+        Device(area, "MJ111", "")
+        Device(area, "MJ112", "")
         Sql("insert into machineruntime (machineid,runtime) select machineid,getdate() from machine where description=@p0 " &
             "insert into machineruntime (machineid,runtime) select machineid,'1 Jan 2020 00:00:00' from machine where description=@p1", "MJ111", "MJ112")
         Dim before As DateTime = Sql("select runtime from runtime").Rows(0)(0)
@@ -138,8 +128,8 @@ Public Class MainWindowTests
     <Fact>
     Public Sub DeleteDeviceRemovesItsIPAddressRowAfterConfirmation()
         Dim area As String = NewArea()
-        Device(area, 131, "")
-        Device(area, 132, "")
+        Device(area, "MJ131", "")
+        Device(area, "MJ132", "")
         Dim window As Form1 = MainWindow(ConfigFolder(area))
         window.Show()
         window.DataGridView1.CurrentCell = window.DataGridView1.Rows(0).Cells("Machine")
@@ -152,7 +142,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub EditDeviceFillsTheDialogAndUpdatesTheMachine()
         Dim area As String = NewArea()
-        Device(area, 141, "")
+        Device(area, "MJ141", "")
         Dim window As Form1 = MainWindow(ConfigFolder(area))
         window.Show()
         window.DataGridView1.CurrentCell = window.DataGridView1.Rows(0).Cells("Machine")
@@ -174,7 +164,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub ListDeletesARowOnlyBehindThePassword()
         Dim area As String = NewArea()
-        Device(area, 151, "")
+        Device(area, "MJ151", "")
         Dim window As Form1 = MainWindow(ConfigFolder(area))
         window.Show()
         window.Button5.PerformClick()
