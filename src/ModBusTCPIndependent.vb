@@ -338,6 +338,15 @@ Public Class ModBusTCPIndependent
     End Sub
 
     Private Sub ModBusTCP_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        txIPAddress.Text = My.Settings.IPAddress
+        txMachine.Text = My.Settings.MachineNo
+        txTipe.Text = My.Settings.MachineTipe
+
+        txBrandMaker.Text = My.Settings.BrandMaker
+        txBrandPacker.Text = My.Settings.BrandPacker
+
+        txBatchMaker.Text = My.Settings.BatchMaker
+        txBatchPacker.Text = My.Settings.BatchPacker
     End Sub
 
 

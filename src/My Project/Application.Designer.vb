@@ -1,6 +1,6 @@
 '------------------------------------------------------------------------------
-' My.Application: starts the program with Form1 as its main form and saves
-' My.Settings when the program exits.
+' My.Application: starts the program with Form1 as its main form (ModBusTCPIndependent when
+' started with that argument) and saves My.Settings when the program exits.
 '------------------------------------------------------------------------------
 
 Option Strict Off
@@ -21,7 +21,11 @@ Namespace My
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = Global.RFIDServer2017.Form1
+            If Me.CommandLineArgs.Contains("ModBusTCPIndependent") Then
+                Me.MainForm = Global.RFIDServer2017.ModBusTCPIndependent
+            Else
+                Me.MainForm = Global.RFIDServer2017.Form1
+            End If
         End Sub
     End Class
 End Namespace
