@@ -475,7 +475,7 @@ Public Class ModBusTCP
                             End If
 
                         ElseIf midPCWord <> Int(machinepacker) And ver3mode Then
-                            SetWord(Int(txMachine.Text), "00 " & Hex(31))
+                            SetWord(Int(machinepacker), "00 " & Hex(31))
                         ElseIf midPCDWord <> Int(txMachine.Text) Then
                             If ver3mode Then
                                 SetWord(Int(txMachine.Text), "00 " & Hex(22))

@@ -48,6 +48,7 @@ Public Class ModBusTcpTests
         Dim area As String = NewArea()
         Device(area, "MJ21", "127.0.0.1")
         Device(area, "MJ22", "127.0.0.1", versi:=2)
+        Sql("update machine set machinepacker='PJ23' where description='MJ21'")
         Dim skip As Integer = PlcOutput.Count
         OpenDevice(area, "MJ21")
 
@@ -55,7 +56,7 @@ Public Class ModBusTcpTests
         Assert.True(WaitFor(Function() PlcPrinted("03 read 4000 x64", skip) AndAlso PlcPrinted("10 write 4417: 004D", skip)))
         ' Tipe, packer no, machine no, then the packer brand: the stand-in has one plain bank, so the
         ' write at 1F lands in the rows that the window reads as the packer brand.
-        For Each [step] In {({55, 77}, "10 write 001F: 1500"), ({80, 21}, "10 write 0016: 1500"), ({56, 21}, "10 write 0000: 0000 0000 0000 0000 0000")}
+        For Each [step] In {({55, 77}, "10 write 001F: 1700"), ({80, 23}, "10 write 0016: 1500"), ({56, 21}, "10 write 0000: 0000 0000 0000 0000 0000")}
             SetRows([step].Item1(0), [step].Item1(1))
             skip = PlcOutput.Count
             Assert.True(WaitFor(Function() PlcPrinted([step].Item2, skip)), [step].Item2)
