@@ -9,8 +9,9 @@ Public Module Harness
     Friend ReadOnly Started As New List(Of Process)
     Dim sqlServerUp As Boolean
 
-    ''' <summary>Starts one of the stand-ins under mono; its output lines are collected in output.</summary>
-    Public Function StartStub(exe As String, arguments As String, Optional output As List(Of String) = Nothing) As Process
+    ''' <summary>Starts one of the stand-ins under mono and waits until it listens on port; its output lines are collected in output.</summary>
+    Public Function StartStub(exe As String, arguments As String, port As Integer, Optional output As List(Of String) = Nothing) As Process
+        If Listening(port) Then Throw New InvalidOperationException("port " & port & " is taken: stop what listens there first")
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Here, exe) & """ " & arguments)
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
@@ -27,28 +28,28 @@ Public Module Harness
         SyncLock Started
             Started.Add(stub)
         End SyncLock
+        Dim until As DateTime = Now.AddSeconds(20)
+        While Not Listening(port)
+            If stub.HasExited OrElse Now > until Then Throw New InvalidOperationException(exe & " did not start")
+            Threading.Thread.Sleep(100)
+        End While
         Return stub
     End Function
 
-    Public Sub WaitForPort(port As Integer)
-        Dim until As DateTime = Now.AddSeconds(20)
-        Do
-            Try
-                Using client As New Net.Sockets.TcpClient("127.0.0.1", port)
-                    Return
-                End Using
-            Catch ex As Net.Sockets.SocketException
-                If Now > until Then Throw
-                Threading.Thread.Sleep(100)
-            End Try
-        Loop
-    End Sub
+    Function Listening(port As Integer) As Boolean
+        Try
+            Using client As New Net.Sockets.TcpClient("127.0.0.1", port)
+                Return True
+            End Using
+        Catch ex As Net.Sockets.SocketException
+            Return False
+        End Try
+    End Function
 
     ''' <summary>A SQL Server stand-in on port with a new database made from schema.</summary>
     Public Sub StartSqlServer(port As Integer, schema As String)
         Dim database As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".db")
-        StartStub("SqlServerStub.exe", String.Format("""{0}"" ""{1}"" {2} {3} {4}", database, schema, User, Secret, port))
-        WaitForPort(port)
+        StartStub("SqlServerStub.exe", String.Format("""{0}"" ""{1}"" {2} {3} {4}", database, schema, User, Secret, port), port)
     End Sub
 
     ''' <summary>The run's SQL Server stand-in on 1433, started once.</summary>
@@ -65,8 +66,7 @@ Public Module Harness
     ''' <summary>The run's PLC stand-in on 127.0.0.1:502, its registers cleared.</summary>
     Public Sub UsePlc()
         If plc Is Nothing OrElse plc.HasExited Then
-            plc = StartStub("ModbusPlc.exe", "", PlcOutput)
-            WaitForPort(502)
+            plc = StartStub("ModbusPlc.exe", "", 502, PlcOutput)
         End If
         SetRegisters(0, New Integer(63) {})
         SetRegisters(&H4000, New Integer(63) {})
