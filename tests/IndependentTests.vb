@@ -5,7 +5,7 @@ Public Class IndependentTests
     Inherits WindowTest
 
     <Fact>
-    Public Sub TheCycleWritesATypedValueThatDiffersAndSkipsItsWritesWithoutATipe()
+    Public Sub TheCycleAndSendCommandWriteTheTypedValuesAndATipeLessCycleSkipsItsWrites()
         UsePlc()
         Dim window As New ModBusTCPIndependent
         window.Show()
@@ -14,6 +14,9 @@ Public Class IndependentTests
         Dim skip As Integer = PlcOutput.Count
         window.Button1.PerformClick()
         Assert.True(WaitFor(Function() PlcPrinted("10 write 0017: 4B00", skip)))
+        window.TextBox1.Text = "00  09  00  00  00  06  01  06  00  30  12  34"
+        window.Button4.PerformClick()
+        Assert.True(WaitFor(Function() PlcPrinted("06 write 0030: 1234", skip)))
 
         window.txTipe.Text = ""
         WaitFor(Function() False, 1)
