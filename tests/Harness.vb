@@ -199,10 +199,15 @@ Public Module Harness
     ''' <summary>An answer for a message box: checks its text, then presses button.</summary>
     Public Function Message(text As String, Optional button As String = "OK") As Action(Of Form)
         Return Sub(box)
-                   Dim shown = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)
+                   Dim shown As String = MessageText(box)
                    Press(box, button)
                    Assert.Equal(text, shown)
                End Sub
+    End Function
+
+    ''' <summary>The text of a message box that MsgBox opened (Mono keeps it in a private field).</summary>
+    Public Function MessageText(box As Form) As String
+        Return box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)
     End Function
 
     ''' <summary>Clicks the button of window whose caption is text.</summary>

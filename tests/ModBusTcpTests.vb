@@ -89,7 +89,7 @@ Public Class ModBusTcpTests
                    Assert.True(WaitFor(Function() Sql("select * from historynew where brand='7AFTA' and machineno=31").Rows.Count = 1))
                End Sub,
                Sub(box)
-                   shown = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
+                   shown = MessageText(box)
                    Press(box, "OK")
                End Sub)
 
