@@ -347,7 +347,7 @@ Public Class ModBusTCP
             Me.Close()
             Exit Sub
         End If
-        If dteye.Columns.Contains("IPHMI") Then IPHMI = dteye.Rows(0)("IPHMI").ToString
+        If dteye.Columns.Contains("IPHMI") Then IPHMI = dteye.Rows(0)("IPHMI").ToString.Trim
         dtView.Columns.Add("Pos")
         dtView.Columns.Add("Value")
         dtView.Columns.Add("Karakter")
@@ -652,6 +652,7 @@ Public Class ModBusTCP
                     Form1.DataGridView1.Rows(cnt - 1).DefaultCellStyle.BackColor = Color.SkyBlue
 
                 End If
+                Form1.DataGridView1.InvalidateRow(cnt - 1)
                 Exit For
             End If
 

@@ -146,10 +146,10 @@ Public Module Harness
         Return "A" & Guid.NewGuid().ToString("N").Substring(0, 8)
     End Function
 
-    ''' <summary>A device as Add LU leaves it: its machine row (packer PJ, batches 0) and its ipaddressnew row.</summary>
+    ''' <summary>A device as Add LU leaves it: its machine row (packer PJ, batches 0) and its ipaddressnew row (IPHMI with a space after it).</summary>
     Public Sub Device(area As String, machine As String, ip As String, Optional versi As Integer = 3, Optional iphmi As String = "")
         Sql("insert into machine (machineid,batchid,batchpackerid,description,machinepacker,area,versi) select coalesce(max(machineid),0)+1,0,0,@p0,@p1,@p2,@p4 from machine " &
-            "insert into ipaddressnew (machine,ipaddress,iphmi) select @p0,@p3,@p5", machine, machine.Replace("MJ", "PJ"), area, ip, versi, iphmi)
+            "insert into ipaddressnew (machine,ipaddress,iphmi) select @p0,@p3,@p5", machine, machine.Replace("MJ", "PJ"), area, ip, versi, iphmi & " ")
     End Sub
 
     ''' <summary>A query on the run's database, values bound as @p0, @p1 ...</summary>
