@@ -403,7 +403,8 @@ Public Class Form1
                 Try
                     dtM_A.Fill(dsM)
                 Catch ex As Exception
-
+                    MsgBox(ex.Message)
+                    Exit Sub
                 End Try
                 RefreshDB()
                 MsgBox("Done")
@@ -470,7 +471,7 @@ Public Class Form1
 
         If ClientMode = False Then
                 Dim myProcesses() As System.Diagnostics.Process
-                If usernameRun <> "" Then
+                If usernameRun = "" AndAlso System.IO.File.Exists(strpath & "\ConfigRun.xml") Then
                     Dim tmp As New DataSet
                     tmp.ReadXml(strpath & "\ConfigRun.xml")
 

@@ -62,11 +62,20 @@ Public Class MainWindowTests
         Sql("insert into machineruntime (machineid,runtime) select machineid,getdate() from machine where description=@p0 " &
             "insert into machineruntime (machineid,runtime) select machineid,'1 Jan 2020 00:00:00' from machine where description=@p1", "MJ111", "MJ112")
         Dim before As DateTime = Sql("select runtime from runtime").Rows(0)(0)
-        Dim window As Form1 = MainWindow(ConfigFolder(area))
+        Dim folder As String = ConfigFolder(area)
+        Dim run As New DataSet
+        run.Tables.Add("Config").Columns.AddRange({New DataColumn("Username"), New DataColumn("Password"), New DataColumn("Domain")})
+        run.Tables(0).Rows.Add("rfidrun", "runpass", "SITE")
+        run.WriteXml(Path.Combine(folder, "ConfigRun.xml"))
+        Dim window As Form1 = MainWindow(folder)
         window.Show()
 
         Assert.True(WaitFor(Function() CDate(Sql("select runtime from runtime").Rows(0)(0)) > before, 5))
         Assert.Equal({Color.SkyBlue, Color.Pink}, window.DataGridView1.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.DefaultCellStyle.BackColor))
+        ' The run-as account of RFIDMES_App.exe is read, its plain password encrypted and written back.
+        run = New DataSet
+        run.ReadXml(Path.Combine(folder, "ConfigRun.xml"))
+        Assert.Equal("runpass", window.Decrypt(run.Tables(0).Rows(0)("Password"), "<passphrase>", "<salt>"))
     End Sub
 
     <Fact>
@@ -159,6 +168,23 @@ Public Class MainWindowTests
         Assert.Equal("141/141/3", filled)
         Assert.Equal({"MJ141"}, GridValues(window.DataGridView1, "Machine"))
         Assert.Equal({area}, GridValues(window.DataGridView1, "BrandMaker"))
+
+        ' An update that fails is said, not "Done": the database refuses writes (SQLite's
+        ' query_only through the stand-in), as a read-only SQL Server database would.
+        window.DataGridView1.CurrentCell = window.DataGridView1.Rows(0).Cells("Machine")
+        Dim shown As String = ""
+        Sql("pragma query_only=1")
+        Try
+            Answer(Sub() window.Button4.PerformClick(),
+                   Sub(dialog) Press(dialog, "OK"),
+                   Sub(box)
+                       shown = MessageText(box)
+                       Press(box, "OK")
+                   End Sub)
+        Finally
+            Sql("pragma query_only=0")
+        End Try
+        Assert.Contains("read-only", shown)
     End Sub
 
     <Fact>
