@@ -16,7 +16,7 @@ Public Class Report
             ' Rows of typeid 4 are grouped per rtcsource, machine and source machine, and typeid 8
             ' rows are joined on the same three keys. The range is tested against the latest
             ' packer-in time of each group.
-            da = New SqlClient.SqlDataAdapter("select cp.rtcsource MakerOut,preRFID PreRFIDPackerIn,cp2.cnt PreRfidQty,packerin PackerIn,cp.cnt PackerInQty,brpkr.CODE BrandPacker,brpkr.Code BrandMaker,mkr.DESCRIPTION FromMaker,pkr.Description ToPacker, bt.DESCRIPTION BatchPacker,bt.DESCRIPTION BatchMaker,iif (brandpacker<>brandmaker,'Brand Error','OK')Status from (select src_machineid,machineid,rtcsource,max(brandid)brandpacker,max(def_brandid)brandmaker,max(batchid)batchid, max(rtc)packerin,count(*)cnt from history where typeid=4 group by rtcsource,machineid,src_machineid)cp left join (select src_machineid,machineid,rtcsource,max(rtc)preRFID,count(*)cnt from history where typeid=8 group by rtcsource,machineid,src_machineid)cp2 on cp.RTCSOURCE=cp2.RTCSOURCE and cp.MACHINEID=cp2.MACHINEID and cp.SRC_MACHINEID=cp2.SRC_MACHINEID left join brand brpkr on cp.brandpacker=brpkr.BRANDID left join brand brmkr on cp.brandmaker=brmkr.BRANDID left join batch bt on cp.batchid=bt.BATCHID left join machine pkr on cp.MACHINEID=pkr.MACHINEID left join machine mkr on cp.SRC_MACHINEID=mkr.MACHINEID where cp.packerin>='" & _
+            da = New SqlClient.SqlDataAdapter("select cp.rtcsource MakerOut,preRFID PreRFIDPackerIn,cp2.cnt PreRfidQty,packerin PackerIn,cp.cnt PackerInQty,brpkr.CODE BrandPacker,brmkr.Code BrandMaker,mkr.DESCRIPTION FromMaker,pkr.Description ToPacker, bt.DESCRIPTION BatchPacker,bt.DESCRIPTION BatchMaker,iif (brandpacker<>brandmaker,'Brand Error','OK')Status from (select src_machineid,machineid,rtcsource,max(brandid)brandpacker,max(def_brandid)brandmaker,max(batchid)batchid, max(rtc)packerin,count(*)cnt from history where typeid=4 group by rtcsource,machineid,src_machineid)cp left join (select src_machineid,machineid,rtcsource,max(rtc)preRFID,count(*)cnt from history where typeid=8 group by rtcsource,machineid,src_machineid)cp2 on cp.RTCSOURCE=cp2.RTCSOURCE and cp.MACHINEID=cp2.MACHINEID and cp.SRC_MACHINEID=cp2.SRC_MACHINEID left join brand brpkr on cp.brandpacker=brpkr.BRANDID left join brand brmkr on cp.brandmaker=brmkr.BRANDID left join batch bt on cp.batchid=bt.BATCHID left join machine pkr on cp.MACHINEID=pkr.MACHINEID left join machine mkr on cp.SRC_MACHINEID=mkr.MACHINEID where cp.packerin>='" & _
                dtDari.Value.ToString("dd MMM yyyy HH:mm:ss") & "' and cp.packerin<'" & dtHingga.Value.ToString("dd MMM yyyy HH:mm:ss") & "' order by cp.packerin desc", Form1.sql_conn)
             Dim ds As New DataSet
             da.Fill(ds)
@@ -82,8 +82,8 @@ Public Class Report
         End If
     End Sub
     ''' <summary>
-    ''' Every byte is XORed with var, and 0 leaves the text unchanged. The function returns False
-    ''' without writing when the file cannot be opened.
+    ''' Every byte is XORed with var, and 0 leaves the text unchanged. The function says why and
+    ''' returns False without writing when the file cannot be opened.
     ''' </summary>
     Function save_csv(ByVal filename As String, ByVal dg As DataGridView, ByVal mode As IO.FileMode, ByVal var As Byte) As Boolean
         Dim i As Integer
@@ -93,47 +93,50 @@ Public Class Report
         Try
             fs = New IO.FileStream(filename, mode)
         Catch ex As Exception
+            MsgBox(ex.Message)
             Exit Function
         End Try
 
-        ' Only a new file gets a header row, so appending adds data rows only.
-        If mode = IO.FileMode.Create Then
-            For k = 0 To dg.Columns.Count - 1
-                If dg.Columns(k).Visible Then
-                    For j = 1 To dg.Columns(k).HeaderText.Length
-                        fs.WriteByte(Asc(Mid(dg.Columns(k).HeaderText, j, 1)) Xor var)
-                    Next
-                    If k <> dg.Columns.Count - 1 Then fs.WriteByte(Asc(",") Xor var)
-                End If
-            Next
-            fs.WriteByte(Asc(Chr(13)) Xor var)
-            fs.WriteByte(Asc(Chr(10)) Xor var)
-        End If
+        Try
+            ' Only a new file gets a header row, so appending adds data rows only.
+            If mode = IO.FileMode.Create Then
+                For k = 0 To dg.Columns.Count - 1
+                    If dg.Columns(k).Visible Then
+                        For j = 1 To dg.Columns(k).HeaderText.Length
+                            fs.WriteByte(Asc(Mid(dg.Columns(k).HeaderText, j, 1)) Xor var)
+                        Next
+                        If k <> dg.Columns.Count - 1 Then fs.WriteByte(Asc(",") Xor var)
+                    End If
+                Next
+                fs.WriteByte(Asc(Chr(13)) Xor var)
+                fs.WriteByte(Asc(Chr(10)) Xor var)
+            End If
 
-        If dg.RowCount = 0 Then
+            If dg.RowCount = 0 Then
+                Exit Function
+            End If
+
+            For i = 1 To dg.RowCount
+                For k = 0 To dg.Columns.Count - 1
+                    If dg.Columns(k).Visible Then
+                        For j = 1 To dg(k, i - 1).Value.ToString.Length
+                            Dim c As Char = Mid(dg(k, i - 1).Value.ToString, j, 1)
+                            ' Fields are not quoted, so a comma is written as a dot, for example "1,5"
+                            ' becomes "1.5".
+                            If c = "," Then c = "."
+                            fs.WriteByte(Asc(c) Xor var)
+                        Next
+                        If k <> dg.Columns.Count - 1 Then fs.WriteByte(Asc(",") Xor var)
+                    End If
+
+                Next
+                fs.WriteByte(Asc(Chr(13)) Xor var)
+                fs.WriteByte(Asc(Chr(10)) Xor var)
+            Next
+            Return True
+        Finally
             fs.Close()
-            Exit Function
-        End If
-
-        For i = 1 To dg.RowCount
-            For k = 0 To dg.Columns.Count - 1
-                If dg.Columns(k).Visible Then
-                    For j = 1 To dg(k, i - 1).Value.ToString.Length
-                        Dim c As Char = Mid(dg(k, i - 1).Value.ToString, j, 1)
-                        ' Fields are not quoted, so a comma is written as a dot, for example "1,5"
-                        ' becomes "1.5".
-                        If c = "," Then c = "."
-                        fs.WriteByte(Asc(c) Xor var)
-                    Next
-                    If k <> dg.Columns.Count - 1 Then fs.WriteByte(Asc(",") Xor var)
-                End If
-
-            Next
-            fs.WriteByte(Asc(Chr(13)) Xor var)
-            fs.WriteByte(Asc(Chr(10)) Xor var)
-        Next
-        fs.Close()
-        Return True
+        End Try
 
     End Function
 End Class

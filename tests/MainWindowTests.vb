@@ -268,6 +268,7 @@ Public Class MainWindowTests
         Assert.Equal({2, 1}, {row.Cells("PackerInQty").Value, row.Cells("PreRfidQty").Value})
         Assert.Equal(New DateTime(2026, 3, 1, 8, 6, 0), row.Cells("PackerIn").Value)
         Assert.Equal("Brand Error", row.Cells("Status").Value)
+        Assert.Equal({"SUMP", "SUMM"}, {row.Cells("BrandPacker").Value, row.Cells("BrandMaker").Value})
     End Sub
 
     <Fact>
