@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Public Class List
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim curentrow As Int16 = DataGridView1.CurrentCellAddress.Y
+        Dim curentrow As Integer = DataGridView1.CurrentCellAddress.Y
 
         ' Y is -1 when the grid has no current cell.
         If curentrow = -1 Then Exit Sub
@@ -12,6 +12,7 @@ Public Class List
         Dim pass As New Password
 
         pass.ShowDialog()
+        pass.Dispose()
 
         If pass.OK = False Then Exit Sub
 
