@@ -335,6 +335,7 @@ Public Class ModBusTCPIndependent
 
         My.Settings.BatchMaker = txBatchMaker.Text
         My.Settings.BatchPacker = txBatchPacker.Text
+        If TCPClient IsNot Nothing Then TCPClient.Close()
     End Sub
 
     Private Sub ModBusTCP_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -477,9 +478,9 @@ Public Class ModBusTCPIndependent
                 End Try
                 commandID += 1
             Case 3
-                ' While rows 58 and 60 differ and request is set, the word at address 16
-                ' alternates between 1 and 0 each cycle. After more than five cycles of difference
-                ' without request, request is forced on.
+                ' While rows 58 and 60 differ and request is set, the word at address 16 is
+                ' toggled between 1 and 0 once and request is cleared. After more than five cycles
+                ' of difference without request, request is forced on again.
                 If dtView.Rows(58).Item("Value").ToString() <> "" Then
                     If dtView.Rows(58).Item("Value") <> dtView.Rows(60).Item("Value") Then
                         If request Then
@@ -493,6 +494,7 @@ Public Class ModBusTCPIndependent
                             End If
 
                             cntreq = 0
+                            request = False
                         Else
                             cntreq += 1
                         End If

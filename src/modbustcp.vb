@@ -167,7 +167,7 @@ Public Class ModBusTCP
                 dabupin.SelectCommand.Parameters.AddWithValue("@defbrand", srcBrand)
                 dabupin.SelectCommand.Parameters.AddWithValue("@rtc", RTC)
                 dabupin.SelectCommand.Parameters.AddWithValue("@srcrtc", srcRTC)
-                MsgBox(dabupin.SelectCommand.CommandText)
+                Debug.WriteLine(dabupin.SelectCommand.CommandText)
                 If srcID = 4 Then
                     txBatchReadM.Text = srcmidDWORDH
                     txBatchReadP.Text = srcmidDWORDL
@@ -216,8 +216,8 @@ Public Class ModBusTCP
 
 
     Private Sub Timer1_Tick(sender As System.Object, e As System.EventArgs) Handles Timer1.Tick
-        ' The timer is stopped during the tick so that a message box opened by GetBuff cannot let
-        ' another tick start reading the stream.
+        ' The timer is stopped during the tick so that no other tick starts reading the stream
+        ' before this one ends.
         Timer1.Enabled = False
         Dim reset As Boolean = False
         Dim hitrx As Boolean = False
@@ -554,6 +554,7 @@ Public Class ModBusTCP
                                 End If
 
                                 cntreq = 0
+                                request = False
                             Else
                                 cntreq += 1
 
@@ -571,7 +572,7 @@ Public Class ModBusTCP
             End Select
 
         Catch ex As Exception
-
+            txStep.Text = ex.Message
         End Try
 
 
@@ -602,11 +603,11 @@ Public Class ModBusTCP
     Private Sub Button5_Click(sender As System.Object, e As System.EventArgs) Handles Button5.Click
         If ver3mode Then
 
-            SetWord(Int(txMachine.Text), "00 " & Hex(21))
-            SetWord(Asc(txTipe.Text), "00 " & Hex(22))
+            SetWord(Int(txMachine.Text), "00 " & Hex(22))
+            SetWord(Asc(txTipe.Text), "00 " & Hex(23))
         Else
-            SetWord(Int(txMachine.Text), "44 " & Hex(21))
-            SetWord(Asc(txTipe.Text), "44 " & Hex(22))
+            SetWord(Int(txMachine.Text), "44 " & Hex(22))
+            SetWord(Asc(txTipe.Text), "44 " & Hex(23))
 
         End If
 
@@ -618,6 +619,10 @@ Public Class ModBusTCP
         Else
             SetDWord(1234, "44 " & Hex(25))
         End If
+    End Sub
+
+    Private Sub ModBusTCP_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If TCPClient IsNot Nothing Then TCPClient.Close()
     End Sub
 
     Private Sub Timer3_Tick(sender As System.Object, e As System.EventArgs) Handles Timer3.Tick
@@ -839,7 +844,8 @@ Public Class ModBusTCP
 
             adaptereye.Fill(New DataTable)
             If dtView.Rows(115)("Value").ToString = "0" Then
-                adaptereye = New SqlClient.SqlDataAdapter("update ipaddressnew set reseterror=0", Form1.sql_conn)
+                adaptereye = New SqlClient.SqlDataAdapter("update ipaddressnew set reseterror=0 where machine=@machine", Form1.sql_conn)
+                adaptereye.SelectCommand.Parameters.AddWithValue("@machine", machineMES)
                 adaptereye.Fill(New DataTable)
 
             End If

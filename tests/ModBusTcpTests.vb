@@ -50,7 +50,7 @@ Public Class ModBusTcpTests
         Device(area, "MJ22", "127.0.0.1", versi:=2)
         Sql("update machine set machinepacker='PJ23' where description='MJ21'")
         Dim skip As Integer = PlcOutput.Count
-        OpenDevice(area, "MJ21")
+        Dim window As ModBusTCP = OpenDevice(area, "MJ21")
 
         Assert.True(WaitFor(Function() PlcPrinted("04 read 0000 x64", skip) AndAlso PlcPrinted("10 write 0017: 4D00", skip)))
         Assert.True(WaitFor(Function() PlcPrinted("03 read 4000 x64", skip) AndAlso PlcPrinted("10 write 4417: 004D", skip)))
@@ -61,6 +61,9 @@ Public Class ModBusTcpTests
             skip = PlcOutput.Count
             Assert.True(WaitFor(Function() PlcPrinted([step].Item2, skip)), [step].Item2)
         Next
+        ' A database value the step cannot take is shown in the Step box.
+        Sql("update machine set batchid=null where description='MJ21'")
+        Assert.True(WaitFor(Function() window.txStep.Text.Contains("DBNull")))
     End Sub
 
     <Fact>
@@ -83,27 +86,30 @@ Public Class ModBusTcpTests
         SetRows(29, 26, 3, 1, 8, 4, 0)
         SetRows(52, 31)
         SetClockToNow()
-        Dim shown As String = ""
-        Answer(Sub()
-                   SetRows(6, 1)
-                   Assert.True(WaitFor(Function() Sql("select * from historynew where brand='7AFTA' and machineno=31").Rows.Count = 1))
-               End Sub,
-               Sub(box)
-                   shown = MessageText(box)
-                   Press(box, "OK")
-               End Sub)
+        SetRows(6, 1)
+        Assert.True(WaitFor(Function() Sql("select * from historynew where brand='7AFTA' and machineno=31").Rows.Count = 1))
 
-        Assert.StartsWith("insert into historynew", shown)
         Dim stored As DataRow = Sql("select * from historynew where brand='7AFTA' and machineno=31").Rows(0)
         Assert.Equal({4, 77, 4}, {stored("IDMachine"), stored("TipeMachine"), stored("SrcMachineNo")})
         Assert.Equal({New DateTime(2026, 3, 1, 8, 4, 0), New DateTime(2026, 3, 1, 8, 3, 0)}, {stored("RTC"), stored("SrcRTC")})
+
+        ' While rows 58 and 60 differ, the handshake word at 10h is toggled once for the read, then
+        ' again only after more than five cycles.
+        Dim skip As Integer = PlcOutput.Count
+        SetRows(60, 1)
+        Assert.True(WaitFor(Function() PlcPrinted("10 write 0010: 0100", skip)))
+        skip = PlcOutput.Count
+        WaitFor(Function() False, 3)
+        Assert.False(PlcPrinted("10 write 0010:", skip))
+        Assert.True(WaitFor(Function() PlcPrinted("10 write 0010: 0000", skip), 15))
     End Sub
 
     <Fact>
     Public Sub TheRowShowsTheDeviceStateAndTheRuntimesAreWritten()
         Dim area As String = NewArea()
         Device(area, "MJ41", "127.0.0.1", iphmi:="127.0.0.1")
-        Sql("update ipaddressnew set reseterror=1 where machine='MJ41'")
+        Device(NewArea(), "MJ43", "")
+        Sql("update ipaddressnew set reseterror=1 where machine in ('MJ41','MJ43')")
         SetRows(115, 7)
         SetRows(0, 20, 1, 1, 0, 0, 0)
         Dim skip As Integer = PlcOutput.Count
@@ -116,6 +122,10 @@ Public Class ModBusTcpTests
         Assert.True(WaitFor(Function() main.DataGridView1.Rows(0).Cells("IPHMI").Style.BackColor = Color.SkyBlue AndAlso Not IsDBNull(runtime().Rows(0)("HMI")), 8))
         Assert.Equal(7, Sql("select errorhmi from ipaddressnew where machine='MJ41'").Rows(0)(0))
         Assert.True(PlcPrinted("10 write 001D: 0100", skip))
+        ' A cleared error clears this device's reset flag alone.
+        SetRows(115, 0)
+        Assert.True(WaitFor(Function() Sql("select reseterror from ipaddressnew where machine='MJ41'").Rows(0)(0) = 0))
+        Assert.Equal(1, Sql("select reseterror from ipaddressnew where machine='MJ43'").Rows(0)(0))
     End Sub
 
     <Fact>
@@ -145,7 +155,7 @@ Public Class ModBusTcpTests
         window.Button4.PerformClick()
         Assert.True(WaitFor(Function() PlcPrinted("10 write 0010: 0000", skip)))
         window.Button5.PerformClick()
-        Assert.True(WaitFor(Function() PlcPrinted("10 write 0015: 3300", skip) AndAlso PlcPrinted("10 write 0016: 4D00", skip)))
+        Assert.True(WaitFor(Function() PlcPrinted("10 write 0016: 3300", skip) AndAlso PlcPrinted("10 write 0017: 4D00", skip)))
         window.Button2.PerformClick()
         Assert.True(WaitFor(Function() PlcPrinted("10 write 0019: 0000 D204", skip)))
     End Sub
