@@ -10,7 +10,7 @@ Public Class AddDevice
 
     End Sub
 
-    Private Sub txNam_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txNama.KeyPress
+    Private Sub txNama_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txNama.KeyPress
 
         ' Only digits and backspace (code 8) get through; setting Handled discards every other
         ' typed key.

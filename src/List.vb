@@ -4,10 +4,10 @@ Imports System.Data.SqlClient
 Public Class List
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim curentrow As Integer = DataGridView1.CurrentCellAddress.Y
+        Dim currentRow As Integer = DataGridView1.CurrentCellAddress.Y
 
         ' Y is -1 when the grid has no current cell.
-        If curentrow = -1 Then Exit Sub
+        If currentRow = -1 Then Exit Sub
 
         Dim pass As New Password
 
@@ -29,7 +29,7 @@ Public Class List
         ' The form title doubles as the table name, and its key column is that name plus ID. Fill
         ' runs this delete as the adapter's select command.
         da = New SqlDataAdapter("delete " & Me.Text & " where " & Me.Text & "ID=@id", Form1.sql_conn)
-        da.SelectCommand.Parameters.AddWithValue("@id", DataGridView1.Item(Me.Text & "ID", curentrow).Value)
+        da.SelectCommand.Parameters.AddWithValue("@id", DataGridView1.Item(Me.Text & "ID", currentRow).Value)
         da.Fill(ds)
 
         RefreshDB()
