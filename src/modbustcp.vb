@@ -368,7 +368,7 @@ Public Class ModBusTCP
         tmPing.Enabled = True
         Timer5.Enabled = True
     End Sub
-    Private Sub Timer2_Tick(sender As System.Object, e As System.EventArgs) Handles tmCekStatus.Tick
+    Private Sub tmCekStatus_Tick(sender As System.Object, e As System.EventArgs) Handles tmCekStatus.Tick
 
         Try
             ' txMachine must be numeric, because the machine number writes below convert it with
