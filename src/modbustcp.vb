@@ -68,10 +68,9 @@ Public Class ModBusTCP
             End If
         Else
             timeoutcnt = 0
-            Dim midPCWord As Int16 = 0
             Try
                 ' An empty row 56 fails this conversion and ends the pass until a reply covers it.
-                midPCWord = dtView.Rows(56)("Value")
+                machineNoPLC = dtView.Rows(56)("Value")
             Catch ex As Exception
                 Exit Sub
             End Try
@@ -89,17 +88,17 @@ Public Class ModBusTCP
                 ' pass, so each rising edge is handled once, even if the insert below fails.
                 request = True
                 Dim brand As String = ""
-                Dim idMachine As Integer = 0
-                Dim midPLCWord As Integer = 0
-                Dim srcID As Int16 = 0
-                Dim srcmidDWORD As Int16 = 0
+                Dim srcMachineNo As Integer = 0
+                Dim srcTipeMachine As Integer = 0
+                Dim idMachine As Int16 = 0
+                Dim srcIdMachine As Int16 = 0
                 Dim srcBrand As String = ""
                 Dim srcRTC As String = "20"
                 Dim RTC As String = "20"
-                Dim srcBatchid As Int16 = 0
+                Dim tagCount As Int16 = 0
                 Dim machineNo As Int16 = 0
-                Dim srcmidDWORDL As Int32 = 0
-                Dim srcmidDWORDH As Int32 = 0
+                Dim batchID As Int32 = 0
+                Dim srcBatchID As Int32 = 0
                 ' v maps to row v + 9, so the tag block is rows 10 to 52. Both clocks are built as
                 ' "20yy/MM/dd HH:mm:ss", one byte per field.
                 For v As Int32 = 1 To 80
@@ -111,9 +110,9 @@ Public Class ModBusTCP
                             End If
 
                         Case 9
-                            idMachine = dtView.Rows(v + 9)("Value")
+                            srcMachineNo = dtView.Rows(v + 9)("Value")
                         Case 10
-                            midPLCWord = dtView.Rows(v + 9)("Value")
+                            srcTipeMachine = dtView.Rows(v + 9)("Value")
                         Case 11 To 13
                             srcRTC = srcRTC + AddZero(dtView.Rows(v + 9)("Value").ToString, 2)
                             If v < 13 Then
@@ -127,11 +126,11 @@ Public Class ModBusTCP
                                 srcRTC = srcRTC + ":"
                             End If
                         Case 17
-                            srcmidDWORD = dtView.Rows(v + 9)("Value")
+                            srcIdMachine = dtView.Rows(v + 9)("Value")
                         Case 18
-                            srcID = dtView.Rows(v + 9)("Value")
+                            idMachine = dtView.Rows(v + 9)("Value")
                         Case 19
-                            srcBatchid = dtView.Rows(v + 9)("Value")
+                            tagCount = dtView.Rows(v + 9)("Value")
                         Case 20 To 22
                             RTC = RTC + AddZero(dtView.Rows(v + 9)("Value").ToString, 2)
                             If v < 22 Then
@@ -150,30 +149,28 @@ Public Class ModBusTCP
                             End If
                         Case 35 To 38
                             ' Four bytes are folded big-endian: 0, 0, 4, 210 gives 1234.
-                            srcmidDWORDH = srcmidDWORDH * 256 + dtView.Rows(v + 9)("Value")
+                            srcBatchID = srcBatchID * 256 + dtView.Rows(v + 9)("Value")
                         Case 39 To 42
-                            srcmidDWORDL = srcmidDWORDL * 256 + dtView.Rows(v + 9)("Value")
+                            batchID = batchID * 256 + dtView.Rows(v + 9)("Value")
                         Case 43
                             machineNo = dtView.Rows(v + 9)("Value")
                     End Select
                 Next
-                ' Values are bound by position in the select list, not by name. batchid takes
-                ' srcmidDWORDL, srcbatchid takes srcmidDWORDH, srcmachineno takes idMachine,
-                ' idmachine takes srcID, srcidmachine takes srcmidDWORD, srctipemachine takes
-                ' midPLCWord and cnt takes srcBatchid. Only integers are concatenated, and text
-                ' goes through parameters.
-                Dim dabupin As New SqlClient.SqlDataAdapter("insert into historynew (brand,defbrand,batchid,srcbatchid,machineno,srcmachineno,idmachine,srcidmachine,tipemachine,srctipemachine,rtc,srcrtc,cnt) select @brand,@defbrand," & srcmidDWORDL.ToString & "," & srcmidDWORDH.ToString & "," & machineNo.ToString & "," & idMachine.ToString & "," & srcID.ToString & "," & srcmidDWORD.ToString & "," & tipeMachine.ToString & "," & midPLCWord.ToString & ",@rtc,@srcrtc," & srcBatchid.ToString, Form1.sql_conn)
-                dabupin.SelectCommand.Parameters.AddWithValue("@brand", brand)
-                dabupin.SelectCommand.Parameters.AddWithValue("@defbrand", srcBrand)
-                dabupin.SelectCommand.Parameters.AddWithValue("@rtc", RTC)
-                dabupin.SelectCommand.Parameters.AddWithValue("@srcrtc", srcRTC)
-                Debug.WriteLine(dabupin.SelectCommand.CommandText)
-                If srcID = 4 Then
-                    txBatchReadM.Text = srcmidDWORDH
-                    txBatchReadP.Text = srcmidDWORDL
+                ' Values are bound by position in the select list, not by name; each variable is
+                ' named after its column (cnt takes tagCount). Only integers are concatenated, and
+                ' text goes through parameters.
+                Dim da As New SqlClient.SqlDataAdapter("insert into historynew (brand,defbrand,batchid,srcbatchid,machineno,srcmachineno,idmachine,srcidmachine,tipemachine,srctipemachine,rtc,srcrtc,cnt) select @brand,@defbrand," & batchID.ToString & "," & srcBatchID.ToString & "," & machineNo.ToString & "," & srcMachineNo.ToString & "," & idMachine.ToString & "," & srcIdMachine.ToString & "," & tipeMachine.ToString & "," & srcTipeMachine.ToString & ",@rtc,@srcrtc," & tagCount.ToString, Form1.sql_conn)
+                da.SelectCommand.Parameters.AddWithValue("@brand", brand)
+                da.SelectCommand.Parameters.AddWithValue("@defbrand", srcBrand)
+                da.SelectCommand.Parameters.AddWithValue("@rtc", RTC)
+                da.SelectCommand.Parameters.AddWithValue("@srcrtc", srcRTC)
+                Debug.WriteLine(da.SelectCommand.CommandText)
+                If idMachine = 4 Then
+                    txBatchReadM.Text = srcBatchID
+                    txBatchReadP.Text = batchID
                 End If
                 Try
-                    dabupin.Fill(New DataSet)
+                    da.Fill(New DataSet)
                 Catch ex As Exception
                 End Try
             End If
@@ -456,27 +453,27 @@ Public Class ModBusTCP
                     'reset data clock PLC
                     If dtView.Rows(56)("Value").ToString <> "" Then
                         If machinepacker = "" Then machinepacker = 0
-                        Dim midPCWord As Int16 = 0
+                        machineNoPackerPLC = 0
                         Try
-                            midPCWord = dtView.Rows(80)("Value")
+                            machineNoPackerPLC = dtView.Rows(80)("Value")
 
 
                         Catch ex As Exception
                         End Try
-                        Dim midPCDWord As Int16 = dtView.Rows(56)("Value")
-                        Dim midPCDWord2 As Int16 = dtView.Rows(55)("Value")
+                        machineNoPLC = dtView.Rows(56)("Value")
+                        tipePLC = dtView.Rows(55)("Value")
                         ' Address bytes come from Hex of a decimal number, so Hex(23) is "17".
                         ' Version 3 uses high byte 00 and the older layout uses 44.
-                        If midPCDWord2 <> Asc(txTipe.Text) Then
+                        If tipePLC <> Asc(txTipe.Text) Then
                             If ver3mode Then
                                 SetWord(Asc(txTipe.Text), "00 " & Hex(23))
                             Else
                                 SetWord(Asc(txTipe.Text), "44 " & Hex(23))
                             End If
 
-                        ElseIf midPCWord <> Int(machinepacker) And ver3mode Then
+                        ElseIf machineNoPackerPLC <> Int(machinepacker) And ver3mode Then
                             SetWord(Int(machinepacker), "00 " & Hex(31))
-                        ElseIf midPCDWord <> Int(txMachine.Text) Then
+                        ElseIf machineNoPLC <> Int(txMachine.Text) Then
                             If ver3mode Then
                                 SetWord(Int(txMachine.Text), "00 " & Hex(22))
                             Else
