@@ -224,9 +224,9 @@ Public Class ModBusTCP
         ' only after a tick that received data.
         Do While TCPStream.DataAvailable
             reset = True
-            Dim line As Byte = TCPStream.ReadByte
+            Dim rxByte As Byte = TCPStream.ReadByte
             If hitrx = True Then
-                buff = buff & line.ToString & " "
+                buff = buff & rxByte.ToString & " "
             End If
 
             If cntInput = 1 Then
@@ -235,7 +235,7 @@ Public Class ModBusTCP
                 buff = ""
                 ' The second header byte is the low byte of the transaction id. Only ids 110 to
                 ' 115, the ones SendRead uses, mark a reply to be stored.
-                If line >= 110 And line <= 115 Then hitrx = True
+                If rxByte >= 110 And rxByte <= 115 Then hitrx = True
             End If
 
 
@@ -248,17 +248,17 @@ Public Class ModBusTCP
                         ' pair swap rows: byte 9 goes to row 1 and byte 10 to row 0.
                         If cntInput Mod 2 = 1 Then
 
-                            dtView.Rows(cntInput - 9 + 1)("Value") = line
-                            dtView.Rows(cntInput - 9 + 1)("Karakter") = Chr(line)
+                            dtView.Rows(cntInput - 9 + 1)("Value") = rxByte
+                            dtView.Rows(cntInput - 9 + 1)("Karakter") = Chr(rxByte)
 
                         Else
-                            dtView.Rows(cntInput - 9 - 1)("Value") = line
-                            dtView.Rows(cntInput - 9 - 1)("Karakter") = Chr(line)
+                            dtView.Rows(cntInput - 9 - 1)("Value") = rxByte
+                            dtView.Rows(cntInput - 9 - 1)("Karakter") = Chr(rxByte)
 
                         End If
                     Else
-                        dtView.Rows(cntInput - 9)("Value") = line
-                        dtView.Rows(cntInput - 9)("Karakter") = Chr(line)
+                        dtView.Rows(cntInput - 9)("Value") = rxByte
+                        dtView.Rows(cntInput - 9)("Karakter") = Chr(rxByte)
 
                     End If
 
@@ -333,18 +333,18 @@ Public Class ModBusTCP
         ' with Int.
         machine = machineMES.Replace("KRW_M", "").Replace("KFM", "").Replace("IFM", "").Replace("PI", "").Replace("PJ", "").Replace("MJ", "")
         machinepacker = machinepackerMES.Replace("KRW_M", "").Replace("KFM", "").Replace("IFM", "").Replace("PI", "").Replace("PJ", "").Replace("MJ", "")
-        Dim adaptereye As New SqlClient.SqlDataAdapter("select * from ipaddressnew where IPAddressNewID='" & IPAddressNewID.ToString & "'", Form1.sql_conn)
-        Dim dteye As New DataTable
-        adaptereye.Fill(dteye)
+        Dim adapter As New SqlClient.SqlDataAdapter("select * from ipaddressnew where IPAddressNewID='" & IPAddressNewID.ToString & "'", Form1.sql_conn)
+        Dim table As New DataTable
+        adapter.Fill(table)
         ' Appending a space lets Substring cut at the first space even when the column has none,
         ' keeping only its first word.
-        IP = dteye.Rows(0)("IPAddress") + " "
+        IP = table.Rows(0)("IPAddress") + " "
         IP = IP.Substring(0, IP.IndexOf(" ")).Replace(" ", "")
         If IP = "" Then
             Me.Close()
             Exit Sub
         End If
-        If dteye.Columns.Contains("IPHMI") Then IPHMI = dteye.Rows(0)("IPHMI").ToString.Trim
+        If table.Columns.Contains("IPHMI") Then IPHMI = table.Rows(0)("IPHMI").ToString.Trim
         dtView.Columns.Add("Pos")
         dtView.Columns.Add("Value")
         dtView.Columns.Add("Karakter")
@@ -380,11 +380,11 @@ Public Class ModBusTCP
 
         Try
 
-            Dim adaptereye As New SqlClient.SqlDataAdapter("select * from _Machine_ViewAll where machine=@machine", Form1.sql_conn)
-            adaptereye.SelectCommand.Parameters.AddWithValue("@machine", machineMES)
-            Dim dteye As New DataTable
-            adaptereye.Fill(dteye)
-            If dteye.Rows.Count = 0 Then
+            Dim adapter As New SqlClient.SqlDataAdapter("select * from _Machine_ViewAll where machine=@machine", Form1.sql_conn)
+            adapter.SelectCommand.Parameters.AddWithValue("@machine", machineMES)
+            Dim table As New DataTable
+            adapter.Fill(table)
+            If table.Rows.Count = 0 Then
                 Me.Close()
 
 
@@ -392,27 +392,27 @@ Public Class ModBusTCP
             End If
 
 
-            Dim MachineID As Integer = dteye.Rows(0)("MachineID")
+            Dim MachineID As Integer = table.Rows(0)("MachineID")
 
-            adaptereye = New SqlClient.SqlDataAdapter("select * from machineruntime where machineid=" & MachineID.ToString, Form1.sql_conn)
-            Dim dseye As New DataSet
-            adaptereye.Fill(dseye)
+            adapter = New SqlClient.SqlDataAdapter("select * from machineruntime where machineid=" & MachineID.ToString, Form1.sql_conn)
+            Dim ds As New DataSet
+            adapter.Fill(ds)
             ' Timer4 and tmPing only update machineruntime, so the row is created here first.
-            If dseye.Tables(0).Rows.Count = 0 Then
-                adaptereye = New SqlClient.SqlDataAdapter("insert into machineruntime (machineid,runtime) select " & MachineID.ToString & ",getdate()", Form1.sql_conn)
+            If ds.Tables(0).Rows.Count = 0 Then
+                adapter = New SqlClient.SqlDataAdapter("insert into machineruntime (machineid,runtime) select " & MachineID.ToString & ",getdate()", Form1.sql_conn)
 
-                adaptereye.Fill(New DataSet)
+                adapter.Fill(New DataSet)
             End If
 
             ' PLC brands are held without these marks, so the database brand is stripped the same
             ' way before comparing.
-            BrandPacker = dteye.Rows(0)("BrandPacker").ToString.Replace("FA", "").Replace("FG", "").Replace(".", "")
-            BrandMaker = dteye.Rows(0)("Brand").ToString.Replace("FA", "").Replace("FG", "").Replace(".", "")
+            BrandPacker = table.Rows(0)("BrandPacker").ToString.Replace("FA", "").Replace("FG", "").Replace(".", "")
+            BrandMaker = table.Rows(0)("Brand").ToString.Replace("FA", "").Replace("FG", "").Replace(".", "")
 
-            batchMaker = dteye.Rows(0)("BatchID")
+            batchMaker = table.Rows(0)("BatchID")
             txBatchMaker.Text = batchMaker
 
-            batchPacker = dteye.Rows(0)("BatchPackerID")
+            batchPacker = table.Rows(0)("BatchPackerID")
             txBatchPacker.Text = batchPacker
 
             Dim RTC As String = "20"
@@ -641,11 +641,11 @@ Public Class ModBusTCP
                 ElseIf Math.Abs(DateDiff(DateInterval.Second, PLCDate, Now)) > 10 Then 'NOW - PLC TIME > 10 SECOND 
                     Form1.DataGridView1.Rows(cnt - 1).DefaultCellStyle.BackColor = Color.Yellow
                 Else
-                    Dim adaptereye As New SqlClient.SqlDataAdapter("update machineruntime set runtime=getdate() where machineid=@machineid", Form1.sql_conn)
-                    adaptereye.SelectCommand.Parameters.AddWithValue("@machineid", Form1.DataGridView1("MachineID", cnt - 1).Value.ToString)
+                    Dim adapter As New SqlClient.SqlDataAdapter("update machineruntime set runtime=getdate() where machineid=@machineid", Form1.sql_conn)
+                    adapter.SelectCommand.Parameters.AddWithValue("@machineid", Form1.DataGridView1("MachineID", cnt - 1).Value.ToString)
                     Try
 
-                        adaptereye.Fill(New DataSet)
+                        adapter.Fill(New DataSet)
                     Catch ex As Exception
 
                     End Try
@@ -677,7 +677,6 @@ Public Class ModBusTCP
 
     Sub WriteCommand(ByVal command As String)
         Dim v As Int16
-        Dim cnt As Int16 = 0
         Dim cmd As String = ""
         ' This is a single pass, so tokens must be separated by one or two spaces. Three spaces
         ' leave an empty token that fails to parse.
@@ -727,23 +726,23 @@ Public Class ModBusTCP
         Do While input.Length < len
             input += Chr(0)
         Loop
-        Dim midDispense As String = ""
+        Dim dataHex As String = ""
         Dim v As Int16
         If ver3mode Then
             ' Version 3 takes each register's two characters in reverse order, so the second
             ' character of each pair is sent first.
             For v = 1 To len
                 If v Mod 2 = 0 Then
-                    midDispense = midDispense & " "
-                    midDispense = midDispense & Hex(Asc(input.Substring(v - 1, 1)))
-                    midDispense = midDispense & " "
-                    midDispense = midDispense & Hex(Asc(input.Substring(v - 2, 1)))
+                    dataHex = dataHex & " "
+                    dataHex = dataHex & Hex(Asc(input.Substring(v - 1, 1)))
+                    dataHex = dataHex & " "
+                    dataHex = dataHex & Hex(Asc(input.Substring(v - 2, 1)))
                 End If
             Next
         Else
             For v = 1 To len
-                midDispense = midDispense & " "
-                midDispense = midDispense & Hex(Asc(input.Substring(v - 1, 1)))
+                dataHex = dataHex & " "
+                dataHex = dataHex & Hex(Asc(input.Substring(v - 1, 1)))
             Next
         End If
 
@@ -751,7 +750,7 @@ Public Class ModBusTCP
         ' Lengths follow Modbus function 16. The header length is len + 7 (unit, function,
         ' address, count and byte count), the register count is len / 2 and the byte count is len.
         ' For len 10 these are 11, 5 and A in hex.
-        Dim command As String = "00  09  00  00  00  " & Hex(len + 7) & "  01  10  " + alamat + "  00  " + Hex(len / 2) + " " + Hex(len) + midDispense
+        Dim command As String = "00  09  00  00  00  " & Hex(len + 7) & "  01  10  " + alamat + "  00  " + Hex(len / 2) + " " + Hex(len) + dataHex
         WriteCommand(command)
     End Sub
     Sub SetWord(ByVal input As Int32, ByVal alamat As String)
@@ -771,33 +770,33 @@ Public Class ModBusTCP
     ''' too long for WriteCommand to parse as a byte.
     ''' </summary>
     Sub SetDWord(ByVal input As Int64, ByVal alamat As String)
-        Dim midDispense As String = ""
+        Dim dataHex As String = ""
 
         If ver3mode Then
-            midDispense = Hex(input Mod 256)
+            dataHex = Hex(input Mod 256)
             input = input \ 256
-            midDispense = midDispense & " " & Hex(input Mod 256)
+            dataHex = dataHex & " " & Hex(input Mod 256)
             input = input \ 256
-            Dim midDispense2 As String = ""
-            midDispense2 = Hex(input Mod 256)
+            Dim highWordHex As String = ""
+            highWordHex = Hex(input Mod 256)
             input = input \ 256
-            midDispense2 = midDispense2 & " " & Hex(input Mod 256)
+            highWordHex = highWordHex & " " & Hex(input Mod 256)
             ' Sends the high word first, each word low byte first: 1234 (4D2 hex) goes out as 0 0
             ' D2 4. After the per-register swap in Timer1_Tick these read back as 0 0 4 D2, the
             ' order GetBuff folds.
-            midDispense = midDispense2 & " " & midDispense
+            dataHex = highWordHex & " " & dataHex
         Else
             ' Plain big-endian: 1234 is sent as 0 0 4 D2.
-            midDispense = Hex(input Mod 256)
+            dataHex = Hex(input Mod 256)
             input = input \ 256
-            midDispense = Hex(input Mod 256) & " " & midDispense
+            dataHex = Hex(input Mod 256) & " " & dataHex
             input = input \ 256
-            midDispense = Hex(input Mod 256) & " " & midDispense
+            dataHex = Hex(input Mod 256) & " " & dataHex
             input = input \ 256
-            midDispense = Hex(input Mod 256) & " " & midDispense
+            dataHex = Hex(input Mod 256) & " " & dataHex
         End If
         ' Length B is 7 plus 4 data bytes, and "00 2 4" asks for two registers and four bytes.
-        Dim command As String = "00  09  00  00  00  B  01  10  " + alamat + "  00  2 4 " + midDispense
+        Dim command As String = "00  09  00  00  00  B  01  10  " + alamat + "  00  2 4 " + dataHex
         WriteCommand(command)
     End Sub
 
@@ -815,11 +814,11 @@ Public Class ModBusTCP
                             Form1.DataGridView1("IPHMI", cnt - 1).Style.BackColor = Color.Yellow
                         Else
                             Form1.DataGridView1("IPHMI", cnt - 1).Style.BackColor = Color.SkyBlue
-                            Dim adaptereye As New SqlClient.SqlDataAdapter("update machineruntime set hmi=getdate() where machineid=@machineid", Form1.sql_conn)
-                            adaptereye.SelectCommand.Parameters.AddWithValue("@machineid", Form1.DataGridView1("MachineID", cnt - 1).Value.ToString)
+                            Dim adapter As New SqlClient.SqlDataAdapter("update machineruntime set hmi=getdate() where machineid=@machineid", Form1.sql_conn)
+                            adapter.SelectCommand.Parameters.AddWithValue("@machineid", Form1.DataGridView1("MachineID", cnt - 1).Value.ToString)
                             Try
 
-                                adaptereye.Fill(New DataSet)
+                                adapter.Fill(New DataSet)
                             Catch ex As Exception
 
                             End Try
@@ -835,30 +834,30 @@ Public Class ModBusTCP
     Private Sub Timer5_Tick(sender As System.Object, e As System.EventArgs) Handles Timer5.Tick
 
         Try
-            Dim adaptereye As New SqlClient.SqlDataAdapter("update ipaddressnew set errorhmi=@errorhmi where machine=@machine", Form1.sql_conn)
-            adaptereye.SelectCommand.Parameters.AddWithValue("@errorhmi", dtView.Rows(115)("Value").ToString)
-            adaptereye.SelectCommand.Parameters.AddWithValue("@machine", machineMES)
+            Dim adapter As New SqlClient.SqlDataAdapter("update ipaddressnew set errorhmi=@errorhmi where machine=@machine", Form1.sql_conn)
+            adapter.SelectCommand.Parameters.AddWithValue("@errorhmi", dtView.Rows(115)("Value").ToString)
+            adapter.SelectCommand.Parameters.AddWithValue("@machine", machineMES)
 
-            adaptereye.Fill(New DataTable)
+            adapter.Fill(New DataTable)
             If dtView.Rows(115)("Value").ToString = "0" Then
-                adaptereye = New SqlClient.SqlDataAdapter("update ipaddressnew set reseterror=0 where machine=@machine", Form1.sql_conn)
-                adaptereye.SelectCommand.Parameters.AddWithValue("@machine", machineMES)
-                adaptereye.Fill(New DataTable)
+                adapter = New SqlClient.SqlDataAdapter("update ipaddressnew set reseterror=0 where machine=@machine", Form1.sql_conn)
+                adapter.SelectCommand.Parameters.AddWithValue("@machine", machineMES)
+                adapter.Fill(New DataTable)
 
             End If
         Catch ex As Exception
         End Try
         Try
 
-            Dim adaptereye As New SqlClient.SqlDataAdapter("select * from ipaddressnew where machine=@machine", Form1.sql_conn)
-            adaptereye.SelectCommand.Parameters.AddWithValue("@machine", machineMES)
-            Dim dteye As New DataTable
+            Dim adapter As New SqlClient.SqlDataAdapter("select * from ipaddressnew where machine=@machine", Form1.sql_conn)
+            adapter.SelectCommand.Parameters.AddWithValue("@machine", machineMES)
+            Dim table As New DataTable
 
 
-            adaptereye.Fill(dteye)
+            adapter.Fill(table)
             ' The flag is written every second, 1 or 0, to register 1D hex. A missing row ends the
             ' pass in the catch.
-            If dteye.Rows(0)("ResetError").ToString = "1" Then
+            If table.Rows(0)("ResetError").ToString = "1" Then
                 SetWord(1, "00 " & Hex(29))
             Else
                 SetWord(0, "00 " & Hex(29))
