@@ -65,8 +65,8 @@ Public Class ModBusTCPIndependent
             End If
         Else
             timeoutcnt = 0
-            Dim bufLen As Int16 = dtView.Rows(56).Item("Value")
-            Dim HMIComLen As Int16 = dtView.Rows(55).Item("Value")
+            machineNoPLC = dtView.Rows(56).Item("Value")
+            tipePLC = dtView.Rows(55).Item("Value")
 
             If start Then
                 oldready = dtView.Rows(6).Item("Value")
@@ -76,78 +76,78 @@ Public Class ModBusTCPIndependent
             ' row 6, so a 1 already there at start does not count.
             If dtView.Rows(6).Item("Value") = 1 And dtView.Rows(6).Item("Value") <> oldready Then
                 request = True
-                Dim HMIComBrandPacker As String = ""
-                Dim HMIComBatchMaker As Integer = 0
-                Dim HMIComBatchPacker As Integer = 0
-                Dim HMIComTipe As Int16 = 0
-                Dim HMIComMachine As Int16 = 0
-                Dim HMIComBrandMaker As String = ""
-                Dim HMIComDtSend As String = "20"
-                Dim HMIComDtRecv As String = "20"
-                Dim HMIComError As Int16 = 0
+                Dim brand As String = ""
+                Dim srcMachineNo As Integer = 0
+                Dim srcTipeMachine As Integer = 0
+                Dim idMachine As Int16 = 0
+                Dim srcIdMachine As Int16 = 0
+                Dim srcBrand As String = ""
+                Dim srcRTC As String = "20"
+                Dim RTC As String = "20"
+                Dim tagCount As Int16 = 0
 
-                Dim dxbuff As Integer = 0
-                Dim Minus As Integer = 0
+                Dim srcBatchID As Integer = 0
+                Dim batchID As Integer = 0
                 For i = 1 To 80
                     Select Case i
                         Case 1 To 8
                             If dtView.Rows(i + 9).Item("Value") > 0 Then
-                                HMIComBrandPacker += Chr(dtView.Rows(i + 9).Item("Value"))
+                                brand += Chr(dtView.Rows(i + 9).Item("Value"))
                             End If
                         Case 9
-                            HMIComBatchMaker = dtView.Rows(i + 9).Item("Value")
+                            srcMachineNo = dtView.Rows(i + 9).Item("Value")
 
                         Case 10
-                            HMIComBatchPacker = dtView.Rows(i + 9).Item("Value")
+                            srcTipeMachine = dtView.Rows(i + 9).Item("Value")
 
                         Case 11 To 13
-                            HMIComDtSend += AddZero(dtView.Rows(i + 9).Item("Value").ToString, 2)
+                            srcRTC += AddZero(dtView.Rows(i + 9).Item("Value").ToString, 2)
 
                             If i < 13 Then
-                                HMIComDtSend += "/"
+                                srcRTC += "/"
                             Else
-                                HMIComDtSend += " "
+                                srcRTC += " "
                             End If
                         Case 14 To 16
-                            HMIComDtSend += AddZero(dtView.Rows(i + 9).Item("Value").ToString, 2)
+                            srcRTC += AddZero(dtView.Rows(i + 9).Item("Value").ToString, 2)
                             If i < 16 Then
-                                HMIComDtSend += ":"
+                                srcRTC += ":"
                             End If
                         Case 17
-                            HMIComMachine = dtView.Rows(i + 9).Item("Value")
+                            srcIdMachine = dtView.Rows(i + 9).Item("Value")
                         Case 18
-                            HMIComTipe = dtView.Rows(i + 9).Item("Value")
+                            idMachine = dtView.Rows(i + 9).Item("Value")
 
                         Case 19
-                            HMIComError = dtView.Rows(i + 9).Item("Value")
+                            tagCount = dtView.Rows(i + 9).Item("Value")
                         Case 20 To 22
-                            HMIComDtRecv += AddZero(dtView.Rows(i + 9).Item("Value").ToString, 2)
+                            RTC += AddZero(dtView.Rows(i + 9).Item("Value").ToString, 2)
 
                             If i < 22 Then
-                                HMIComDtRecv += "/"
+                                RTC += "/"
                             Else
-                                HMIComDtRecv += " "
+                                RTC += " "
                             End If
                         Case 23 To 25
-                            HMIComDtRecv += AddZero(dtView.Rows(i + 9).Item("Value").ToString, 2)
+                            RTC += AddZero(dtView.Rows(i + 9).Item("Value").ToString, 2)
                             If i < 25 Then
-                                HMIComDtRecv += ":"
+                                RTC += ":"
                             End If
 
                         Case 26 To 34
                             If dtView.Rows(i + 9).Item("Value") > 0 Then
-                                HMIComBrandMaker += Chr(dtView.Rows(i + 9).Item("Value"))
+                                srcBrand += Chr(dtView.Rows(i + 9).Item("Value"))
                             End If
 
                         Case 35 To 38
-                            dxbuff = dxbuff * 256 + dtView.Rows(i + 9).Item("Value")
+                            srcBatchID = srcBatchID * 256 + dtView.Rows(i + 9).Item("Value")
                         Case 39 To 42
-                            Minus = Minus * 256 + dtView.Rows(i + 9).Item("Value")
+                            batchID = batchID * 256 + dtView.Rows(i + 9).Item("Value")
                     End Select
 
                 Next
 
-                Me.Text = (HMIComDtRecv)
+                Me.Text = RTC
             End If
             ' PLC values are rebuilt from zero on every call, so a shorter brand does not keep old
             ' characters.
@@ -181,11 +181,11 @@ Public Class ModBusTCPIndependent
             Next
 
 
-            txBatchMakerPLC.Text = (BatchMakerPLC)
-            txBatchPackerPLC.Text = (BatchPackerPLC)
+            txBatchMakerPLC.Text = BatchMakerPLC
+            txBatchPackerPLC.Text = BatchPackerPLC
 
-            txBrandMakerPLC.Text = (BrandMakerPLC)
-            txBrandPackerPLC.Text = (BrandPackerPLC)
+            txBrandMakerPLC.Text = BrandMakerPLC
+            txBrandPackerPLC.Text = BrandPackerPLC
 
             oldready = dtView.Rows(6).Item("Value")
             start = False
@@ -316,7 +316,7 @@ Public Class ModBusTCPIndependent
             TCPClient.SendTimeout = 2000
             TCPStream = TCPClient.GetStream
             connect = True
-            Me.Text = (machineMES & " Connected ( " & IP & " )")
+            Me.Text = machineMES & " Connected ( " & IP & " )"
             Timer1.Enabled = True
             Timer2.Enabled = True
 
@@ -510,30 +510,29 @@ Public Class ModBusTCPIndependent
     End Sub
     Sub WriteCommand(command As String)
         Dim cnt As Int16
-        Dim idx As Int16 = 0
         Dim bufhex As String = ""
         command = command.Replace("  ", " ")
         TextBox4.Text = command
-        Dim idx2 As Int16 = 0
+        Dim idx As Int16 = 0
         ' Tokens must be hex 0 to FF separated by one or two spaces, since the Replace above turns
         ' each double space into one. Each ReDim sets pcbuf to the token count so far, so it ends
         ' exactly as long as this command.
         For cnt = 1 To command.Length
             If command.Substring(cnt - 1, 1) = " " Then
-                ReDim Preserve pcbuf(idx2)
-                pcbuf(idx2) = Convert.ToInt16(bufhex, 16)
-                idx2 += 1
+                ReDim Preserve pcbuf(idx)
+                pcbuf(idx) = Convert.ToInt16(bufhex, 16)
+                idx += 1
                 bufhex = ""
             Else
                 bufhex &= command.Substring(cnt - 1, 1)
             End If
         Next
         If bufhex <> "" Then
-            ReDim Preserve pcbuf(idx2)
-            pcbuf(idx2) = Convert.ToInt16(bufhex, 16)
-            idx2 += 1
+            ReDim Preserve pcbuf(idx)
+            pcbuf(idx) = Convert.ToInt16(bufhex, 16)
+            idx += 1
         End If
-        If idx2 > 0 Then
+        If idx > 0 Then
 
             Try
                 TCPStream.Write(pcbuf, 0, pcbuf.Length)
@@ -585,14 +584,14 @@ Public Class ModBusTCPIndependent
         input = input \ 256
         hexLow &= " " & Hex(input Mod 256)
         input = input \ 256
-        Dim hex1 As String = ""
-        hex1 = Hex(input Mod 256)
+        Dim hexHigh As String = ""
+        hexHigh = Hex(input Mod 256)
         input = input \ 256
-        hex1 &= " " & Hex(input Mod 256)
+        hexHigh &= " " & Hex(input Mod 256)
 
         ' Only the low 32 bits are sent, high word first, each word low byte first. For example,
         ' 5678 (hex 162E) becomes "0 0 2E 16".
-        hexLow = hex1 & " " & hexLow
+        hexLow = hexHigh & " " & hexLow
         ' B is 11, which is 7 plus 4 data bytes. "2 4" means two registers and four bytes.
         Dim command As String = "00  09  00  00  00  B  01  10  " & alamat & "  00  2 4 " & hexLow
         WriteCommand(command)
