@@ -171,8 +171,6 @@ Public Class Form1
         '' Convert encrypted data into a base64-encoded string.
         Dim cipherText As String
         cipherText = Convert.ToBase64String(cipherTextBytes)
-        If ToInteger Then
-        End If
         '' Return encrypted string.
         Encrypt = cipherText
     End Function

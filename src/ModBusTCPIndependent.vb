@@ -201,8 +201,6 @@ Public Class ModBusTCPIndependent
         While TCPStream.DataAvailable
             found = True
             TCPDataRec = TCPStream.ReadByte
-            If CheckBox1.Checked Then
-            End If
             If cntInput = 1 Then
                 ' Byte 1 is the low byte of the transaction ID. 57 is hex 39, the ID in
                 ' CommandRead, so only read replies fill the table. Write replies carry 09 and are
@@ -261,7 +259,6 @@ Public Class ModBusTCPIndependent
                     If i < 6 Then
                         strTime += ":"
                     End If
-                Case 17
             End Select
 
         Next
@@ -368,7 +365,6 @@ Public Class ModBusTCPIndependent
                     If i < 6 Then
                         strTime += ":"
                     End If
-                Case 17
             End Select
 
         Next

@@ -230,8 +230,6 @@ Public Class ModBusTCP
             End If
 
             If cntInput = 1 Then
-                If buff <> "" Then
-                End If
                 buff = ""
                 ' The second header byte is the low byte of the transaction id. Only ids 110 to
                 ' 115, the ones SendRead uses, mark a reply to be stored.
@@ -430,7 +428,6 @@ Public Class ModBusTCP
                         If V < 6 Then
                             RTC = RTC + ":"
                         End If
-                    Case 17
                 End Select
             Next
             txStep.Text = RTC
