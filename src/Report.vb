@@ -82,10 +82,10 @@ Public Class Report
         End If
     End Sub
     ''' <summary>
-    ''' Every byte is XORed with var, and 0 leaves the text unchanged. The function says why and
-    ''' returns False without writing when the file cannot be opened.
+    ''' Every byte is XORed with xorKey, and 0 leaves the text unchanged. The function says why
+    ''' and returns False without writing when the file cannot be opened.
     ''' </summary>
-    Function save_csv(ByVal filename As String, ByVal dg As DataGridView, ByVal mode As IO.FileMode, ByVal var As Byte) As Boolean
+    Function save_csv(ByVal filename As String, ByVal dg As DataGridView, ByVal mode As IO.FileMode, ByVal xorKey As Byte) As Boolean
         Dim i As Integer
         Dim j As Integer
         Dim k As Integer
@@ -103,13 +103,13 @@ Public Class Report
                 For k = 0 To dg.Columns.Count - 1
                     If dg.Columns(k).Visible Then
                         For j = 1 To dg.Columns(k).HeaderText.Length
-                            fs.WriteByte(Asc(Mid(dg.Columns(k).HeaderText, j, 1)) Xor var)
+                            fs.WriteByte(Asc(Mid(dg.Columns(k).HeaderText, j, 1)) Xor xorKey)
                         Next
-                        If k <> dg.Columns.Count - 1 Then fs.WriteByte(Asc(",") Xor var)
+                        If k <> dg.Columns.Count - 1 Then fs.WriteByte(Asc(",") Xor xorKey)
                     End If
                 Next
-                fs.WriteByte(Asc(Chr(13)) Xor var)
-                fs.WriteByte(Asc(Chr(10)) Xor var)
+                fs.WriteByte(Asc(Chr(13)) Xor xorKey)
+                fs.WriteByte(Asc(Chr(10)) Xor xorKey)
             End If
 
             If dg.RowCount = 0 Then
@@ -124,14 +124,14 @@ Public Class Report
                             ' Fields are not quoted, so a comma is written as a dot, for example "1,5"
                             ' becomes "1.5".
                             If c = "," Then c = "."
-                            fs.WriteByte(Asc(c) Xor var)
+                            fs.WriteByte(Asc(c) Xor xorKey)
                         Next
-                        If k <> dg.Columns.Count - 1 Then fs.WriteByte(Asc(",") Xor var)
+                        If k <> dg.Columns.Count - 1 Then fs.WriteByte(Asc(",") Xor xorKey)
                     End If
 
                 Next
-                fs.WriteByte(Asc(Chr(13)) Xor var)
-                fs.WriteByte(Asc(Chr(10)) Xor var)
+                fs.WriteByte(Asc(Chr(13)) Xor xorKey)
+                fs.WriteByte(Asc(Chr(10)) Xor xorKey)
             Next
             Return True
         Finally
