@@ -343,11 +343,11 @@ Public Class Form1
         Dim frmAddDevice As New AddDevice
             frmAddDevice.ShowDialog()
             If frmAddDevice.OK Then
-                Dim p As String = "PI"
-                If HMSMode Then p = "MJ"
+                Dim prefix As String = "PI"
+                If HMSMode Then prefix = "MJ"
                 Dim dtM_A As New SqlClient.SqlDataAdapter("insert into ipaddressnew (machine,ipaddress,iphmi) select @machine,@ipaddress,@iphmi delete machine where description=@machine  " _
                                                           & " insert into machine (machineid,brandid,batchid,mtr_brandid,description,batchpackerid,brandpackerid,machinepacker,area,versi) select " & GetTableMaxID("Machine").ToString & "," & GetTableIDWithNew("Brand", frmAddDevice.txBrandMaker.Text, "Code").ToString & "," & GetTableIDWithNew("Batch", frmAddDevice.txBatchMaker.Text, "Description").ToString & ",0,@description," & GetTableIDWithNew("Batch", frmAddDevice.txBatchPacker.Text, "Description").ToString & "," & GetTableIDWithNew("Brand", frmAddDevice.txBrandPacker.Text, "Code").ToString & ",@machinepacker,@area,@versi", sql_conn)
-                dtM_A.SelectCommand.Parameters.AddWithValue("@machine", p & frmAddDevice.txNama.Text)
+                dtM_A.SelectCommand.Parameters.AddWithValue("@machine", prefix & frmAddDevice.txNama.Text)
                 dtM_A.SelectCommand.Parameters.AddWithValue("@ipaddress", frmAddDevice.txIPAddress.Text)
                 dtM_A.SelectCommand.Parameters.AddWithValue("@iphmi", frmAddDevice.txIPHMI.Text & " ")
                 dtM_A.SelectCommand.Parameters.AddWithValue("@description", "MJ" & frmAddDevice.txNama.Text)
