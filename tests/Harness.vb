@@ -1,5 +1,5 @@
 ' Test helpers: start the stand-ins, give each test a folder with its own Config.xml (its own area),
-' answer the modal windows that a job opens, and read the database the way the program does.
+' answer the modal windows that the program opens, and read the database the way the program does.
 Imports System.Reflection
 
 Public Module Harness

@@ -1,4 +1,4 @@
-' Form1's jobs against the SQL Server stand-in: start, refresh, the device buttons, List and Report.
+' Form1 against the SQL Server stand-in: start, refresh, the device buttons, List and Report.
 <Collection("Stand-ins")>
 Public Class MainWindowTests
     Inherits WindowTest

@@ -1,4 +1,4 @@
-' The ModBusTCP windows' jobs, opened by Form1 for the area's devices, against both stand-ins.
+' The ModBusTCP windows, opened by Form1 for the area's devices, against both stand-ins.
 <Collection("Stand-ins")>
 Public Class ModBusTcpTests
     Inherits WindowTest
